@@ -24,9 +24,23 @@ Public Class FRM_Coordinaat
         If TXT_X.Text = "" Or TXT_Y.Text = "" Or TXT_Z.Text = "" Then
             MsgBox("Er dient een waarde ingevuld te worden voor alle velden!")
         Else
-            ' Hide keeps the form and its typed values alive after it disappears.
+            ' The typed values become the coordinates of the current GEF file. Hide keeps the form and
+            ' its typed values alive after it disappears.
+            XCoord = CDbl(TXT_X.Text)
+            YCoord = CDbl(TXT_Y.Text)
+            ZCoord = CDbl(TXT_Z.Text)
             Me.Hide()
         End If
 
+    End Sub
+
+    Private Sub BTN_PickCoordinate_Click(sender As Object, e As EventArgs) Handles BTN_PickCoordinate.Click
+        ' A point picked in the drawing fills all three boxes; a cancelled pick leaves them as they are.
+        Dim Ptres As Autodesk.AutoCAD.EditorInput.PromptPointResult = AcadDoc.Editor.GetPoint(vbLf & "Prik de locatie van de boring: ")
+        If Ptres.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
+            TXT_X.Text = Ptres.Value.X
+            TXT_Y.Text = Ptres.Value.Y
+            TXT_Z.Text = Ptres.Value.Z
+        End If
     End Sub
 End Class

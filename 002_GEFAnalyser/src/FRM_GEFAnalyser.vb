@@ -146,9 +146,9 @@ Public Class FRM_GEFAnalyser
             ' all-upper case. A file ending in .Gef is not listed.
             Type_bestand = DirPath.Substring(DirPath.Length - 3, 3)
             If Type_bestand = "gef" Or Type_bestand = "GEF" Then
-                ' The list shows bare file names. The folder comes back from TXT_GEFLocatie as
-                ' GEFFolder at import.
-                pos = DirPath.LastIndexOf("\")
+                ' The list shows bare file names, cut after the last "\" or "/". The folder comes back
+                ' from TXT_GEFLocatie as GEFFolder at import.
+                pos = DirPath.LastIndexOfAny({"\"c, "/"c})
                 DirPath = DirPath.Substring(pos + 1)
                 ListView_GEF.Items.Add(DirPath)
             End If
@@ -280,6 +280,12 @@ Public Class FRM_GEFAnalyser
                 For i = 0 To MaxBestand
                     result = ImportGEF.ImportGEFBestand(GEFFiles(i), point)
                     If result = True Then
+                        ' A coordinate still 0 is missing from the file: the user gives it in
+                        ' FRM_Coordinaat, which writes it back to XCoord, YCoord and ZCoord.
+                        If XCoord = 0 Or YCoord = 0 Or ZCoord = 0 Then
+                            Dim FRM_Coord As New FRM_Coordinaat
+                            FRM_Coord.ShowDialog()
+                        End If
 
 
                         If CHK_Civil3DPoints.Checked Then
@@ -291,7 +297,7 @@ Public Class FRM_GEFAnalyser
                                 ' with more than two columns. Exit Sub inside Try still runs
                                 ' Finally, so the cursor is reset.
                                 If test3 Then
-                                    DatabaseExist = MateriaalToekenning.WaterLagenAanmaken()
+                                    DatabaseExist = MateriaalToekenning.FillSWTable()
                                 Else
                                     MsgBox("De toepassing kan niet verder gaan omdat de vergelijkingstabel niet goed werd geladen")
                                     Exit Sub
@@ -447,8 +453,8 @@ Public Class FRM_GEFAnalyser
         Dim TxtPath As String
         TxtPath = ConfigFile
         ' Notepad runs as a separate process, and this call returns without waiting for it to
-        ' close.
-        Process.Start("notepad.exe", TxtPath)
+        ' close. The path is quoted so that spaces and backslashes in it reach Notepad intact.
+        Process.Start("notepad.exe", """" & TxtPath & """")
 
 
     End Sub

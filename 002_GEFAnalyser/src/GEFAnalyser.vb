@@ -91,7 +91,7 @@ Public Class ImportGEF
         End If
     End Function
 
-    Public Shared Function ImportGEF(ByVal CurrentFile As String, ByVal definitionOnly As Boolean) As Boolean
+    Public Shared Function ImportGEFBestand(ByVal CurrentFile As String, ByVal definitionOnly As Boolean) As Boolean
         Try
             'definitionOnly -> Only the header of the GEF file should be checked
             'http://www.gef.nl/Formaat_Def/SST-GEF_versie-4.01_2006-05-02.pdf
