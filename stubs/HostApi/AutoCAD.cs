@@ -153,10 +153,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected virtual string Details() => "";
     }
 
-    public abstract class Curve : Entity
-    {
-        public virtual DBObjectCollection GetOffsetCurves(double offsetDist) => throw new NotSupportedException();
-    }
+    public abstract class Curve : Entity { }
 
     public class Polyline : Curve
     {
@@ -167,7 +164,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void AddVertexAt(int index, Point2d pt, double bulge, double startWidth, double endWidth) => vertices.Insert(index, pt);
 
         // A positive distance moves each segment to the right of the drawing direction.
-        public override DBObjectCollection GetOffsetCurves(double offsetDist)
+        public DBObjectCollection GetOffsetCurves(double offsetDist)
         {
             var copy = new Polyline { Layer = Layer, Color = Color };
             for (int i = 0; i < vertices.Count; i++)
@@ -191,18 +188,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         readonly List<PolylineVertex3d> vertices = new List<PolylineVertex3d>();
         public override string DxfName => "POLYLINE";
-        public Polyline3d() { }
         public Polyline3d(Poly3dType type, Point3dCollection vertices, bool closed)
         {
             foreach (var p in vertices) this.vertices.Add(new PolylineVertex3d { Position = p, Owner = this });
         }
         public IEnumerator GetEnumerator()
         {
-            foreach (var v in vertices)
-            {
-                if (v.Database == null && Database != null) Database.Add(v, this);
-                yield return v.Id;
-            }
+            foreach (var v in vertices) yield return v.Id;
         }
         public override IEnumerable<DBObject> Children => vertices;
         protected override string Details() => string.Join(" ", vertices.Select(v => v.Position));
@@ -298,8 +290,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public struct TypedValue
     {
-        public TypedValue(int typeCode, object value) { TypeCode = (short)typeCode; Value = value; }
-        public TypedValue(DxfCode typeCode, object value) : this((int)typeCode, value) { }
+        public TypedValue(DxfCode typeCode, object value) { TypeCode = (short)typeCode; Value = value; }
         public short TypeCode { get; }
         public object Value { get; }
         public override string ToString() => "(" + TypeCode + "," + Value + ")";
@@ -471,7 +462,6 @@ namespace Autodesk.AutoCAD.EditorInput
         readonly ObjectId[] ids;
         internal SelectionSet(ObjectId[] ids) { this.ids = ids; }
         public ObjectId[] GetObjectIds() => ids;
-        public int Count => ids.Length;
     }
 
     public class PromptResult
@@ -493,7 +483,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public Func<string, string> Input { get; set; } = message => Console.In.ReadLine();
 
         public void WriteMessage(string message) => Console.Write(message);
-        public void WriteMessage(string message, params object[] parameter) => Console.Write(message, parameter);
 
         string Ask(string message)
         {
