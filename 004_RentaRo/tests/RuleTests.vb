@@ -59,14 +59,13 @@ Public Class RuleTests
     <Fact> Public Sub IdMxString_TellsWhenThePolylineHasNoXrecord()
         Dim db As Database = NewDrawing()
         Dim plain As Polyline3d = MxString(db, Nothing, P(0, 0), P(1, 1))
-        Dim other As Polyline3d = MxString(db, "X", P(0, 0), P(1, 1))
-        Using tr As Transaction = db.TransactionManager.StartTransaction()
-            CType(tr.GetObject(other.ExtensionDictionary, OpenMode.ForWrite), DBDictionary).SetAt("ANDERS", New Xrecord)
-            tr.Commit()
-        End Using
-        Answer(plain.Id.Handle)
+        Dim other As Polyline3d = MxString(db, Nothing, P(0, 0), P(1, 1))
+        other.CreateExtensionDictionary()
+        ' One has no extension dictionary, the other a dictionary without MXGENIO1.
+        Answer(plain.Id.Handle, other.Id.Handle)
         Call New Master().ALVAVEX_IdMxString()
-        Assert.EndsWith("De 3d polyline is niet via de genio importer ingelezen!", CommandLine)
+        Call New Master().ALVAVEX_IdMxString()
+        Assert.Equal(2, CommandLine.Split({"De 3d polyline is niet via de genio importer ingelezen!"}, StringSplitOptions.None).Length - 1)
     End Sub
 
     <Fact> Public Sub RebuildAllSurfaces_SaysSoWhenThereAreNone()
