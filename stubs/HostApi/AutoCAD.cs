@@ -401,6 +401,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public DBObject FindByHandle(string handle) =>
             long.TryParse(handle, NumberStyles.HexNumber, CultureInfo.InvariantCulture, out var h) ? Objects.FirstOrDefault(o => o.Handle == h) : null;
 
+        // Civil objects and table records are known by their Name.
+        public T FindByName<T>(string name) where T : DBObject =>
+            objects.OfType<T>().FirstOrDefault(o => o.GetType().GetProperty("Name")?.GetValue(o) as string == name);
+
         public BlockTableRecord ModelSpace => (BlockTableRecord)blocks[BlockTableRecord.ModelSpace].Obj;
         public IEnumerable<LayerTableRecord> Layers => layers.Records;
         public IEnumerable<BlockTableRecord> Blocks => blocks.Records;
@@ -529,8 +533,7 @@ namespace Autodesk.AutoCAD.EditorInput
         }
 
         DBObject Find(string key) =>
-            document.Database.FindByHandle(key) ??
-            document.Database.Objects.FirstOrDefault(o => o.GetType().GetProperty("Name")?.GetValue(o) as string == key && o is Entity);
+            document.Database.FindByHandle(key) ?? document.Database.FindByName<Entity>(key);
 
         public PromptEntityResult GetEntity(PromptEntityOptions options)
         {

@@ -73,9 +73,6 @@ static class Runner
         }
     }
 
-    static T Named<T>(string name) where T : DBObject =>
-        Doc.Database.Objects.OfType<T>().First(o => (string)o.GetType().GetProperty("Name").GetValue(o) == name);
-
     static void Run(string name, string[] a)
     {
         var db = Doc.Database;
@@ -125,7 +122,7 @@ static class Runner
                 break;
             case "PROFILEVIEW":
                 {
-                    var alignment = Named<Alignment>(a[0]);
+                    var alignment = db.FindByName<Alignment>(a[0]);
                     var style = new ProfileViewStyle();
                     style.GraphStyle.VerticalExaggeration = double.Parse(a[5], CultureInfo.InvariantCulture);
                     db.Add(style, null);
@@ -147,7 +144,7 @@ static class Runner
                 }
                 break;
             case "BREAKLINE":
-                Named<TinSurface>(a[0]).BreaklinesDefinition.Add(new SurfaceOperationAddBreakline { new SurfaceBreakline(new Point3dCollection(a.Skip(1).Select(P).ToArray())) });
+                db.FindByName<TinSurface>(a[0]).BreaklinesDefinition.Add(new SurfaceOperationAddBreakline { new SurfaceBreakline(new Point3dCollection(a.Skip(1).Select(P).ToArray())) });
                 break;
             case "PIPENETWORK":
                 {
