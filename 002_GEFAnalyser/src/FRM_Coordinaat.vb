@@ -24,12 +24,12 @@ Public Class FRM_Coordinaat
         If TXT_X.Text = "" Or TXT_Y.Text = "" Or TXT_Z.Text = "" Then
             MsgBox("Er dient een waarde ingevuld te worden voor alle velden!")
         Else
-            ' The typed values become the coordinates of the current GEF file. Hide keeps the form and
-            ' its typed values alive after it disappears.
+            ' The typed values become the coordinates of the current GEF file. Setting DialogResult ends
+            ' the dialog and enables the import form again; the form is only hidden, so its typed values stay.
             XCoord = CDbl(TXT_X.Text)
             YCoord = CDbl(TXT_Y.Text)
             ZCoord = CDbl(TXT_Z.Text)
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
         End If
 
     End Sub

@@ -168,6 +168,7 @@ Public Class CommandTests
                             coord.Button1.PerformClick()
                         End Sub)
             Assert.Equal("", shown)
+            Assert.True(frm.Enabled, "the import form takes clicks again once the coordinates are given")
         End Using
         Assert.Equal({7.0, 8.0, 9.0}, {XCoord, YCoord, ZCoord})
         Dim zand As CogoPoint = Entities(Of CogoPoint).First()
