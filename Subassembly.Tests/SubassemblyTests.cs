@@ -103,7 +103,7 @@ namespace Subassembly.Tests
         [Theory, MemberData(nameof(Classes))]
         public void ProxyNotOlderThanTheTemplate_IsKept(string className, string xamlId, string version)
         {
-            Assert.Equal("NullReferenceException", HostDomain.PlaceCopy(className, out string folder, OldProxy(xamlId, TimeSpan.Zero)));
+            Assert.Equal("TypeInitializationException>ApplicationException>BadImageFormatException", HostDomain.PlaceCopy(className, out string folder, OldProxy(xamlId, TimeSpan.Zero)));
             Assert.Equal("old", File.ReadAllText(Path.Combine(folder, xamlId + "_Proxy.dll")));
         }
 
@@ -114,9 +114,12 @@ namespace Subassembly.Tests
         }
 
         [Theory, MemberData(nameof(Classes))]
-        public void ProxyWithoutTemplate_CallsFailWithNullReference(string className, string xamlId, string version)
+        public void ProxyWithoutTemplate_IsLoadedAsItIs(string className, string xamlId, string version)
         {
-            WithTemplate(null, () => Assert.Equal("NullReferenceException", HostDomain.PlaceCopy(className, out _, OldProxy(xamlId, TimeSpan.Zero))));
+            HostDomain.PlaceCopy(className, out string compiled);
+            string proxy = xamlId + "_Proxy.dll";
+            WithTemplate(null, () => Assert.Equal(Calls(className, xamlId, version),
+                HostDomain.PlaceCopy(className, out _, folder => File.Copy(Path.Combine(compiled, proxy), Path.Combine(folder, proxy)))));
         }
 
         [Theory, MemberData(nameof(Classes))]

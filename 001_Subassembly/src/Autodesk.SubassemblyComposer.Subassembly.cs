@@ -38,8 +38,8 @@ namespace Subassembly
             {
                 if (!File.Exists(templatePath))
                 {
-                    // No template to rebuild from, so nothing is loaded: the proxy fields stay
-                    // null and every public call will throw NullReferenceException.
+                    // No template to rebuild from, so the existing proxy is loaded as it is.
+                    InitializeMethods(proxyDllPath);
                     return;
                 }
 
@@ -87,13 +87,13 @@ namespace Subassembly
 
         private static void InitializeMethods(string dllFile)
         {
-            // Any load or reflection failure is swallowed, leaving some or all fields null;
-            // callers then fail at Invoke rather than here.
+            // A load or reflection failure is thrown on with its cause, so the type initializer
+            // fails here rather than every call at Invoke.
             try
             {
                 Assembly proxyAssembly = Assembly.LoadFrom(dllFile);
                 // The name must match the namespace and class the template produces, or GetType
-                // throws and the catch below hides it.
+                // throws.
                 Type proxyType = proxyAssembly.GetType("Autodesk.SubassemblyComposer.CivilRuntime.Boordsteen_TYPE_III", true);
                 _DrawMethod = proxyType.GetMethod("Draw");
                 _GetLogicalNamesMethod = proxyType.GetMethod("GetLogicalNames");
@@ -101,8 +101,9 @@ namespace Subassembly
                 _GetOutputParametersMethod = proxyType.GetMethod("GetOutputParameters");
                 _subassemblyProxy = Activator.CreateInstance(proxyType);
             }
-            catch (Exception)
+            catch (Exception e)
             {
+                throw new ApplicationException("Failed to load the proxy from " + dllFile + "!", e);
             }
         }
 

@@ -2,6 +2,7 @@ namespace Subassembly
 {
     using System;
     using System.IO;
+    using System.Linq;
     using System.Reflection;
     using System.CodeDom.Compiler;
     using System.Windows.Forms;
@@ -44,8 +45,8 @@ namespace Subassembly
                 }
                 else
                 {
-                    // With a DLL present but no template, nothing is loaded and every forwarding
-                    // method throws NullReferenceException, because the fields stay null.
+                    // With a DLL present but no template, the existing DLL is loaded as it is.
+                    InitializeMethods(dllPath);
                     return;
                 }
             }
@@ -82,13 +83,13 @@ namespace Subassembly
         /// <param name="dllFile">DLL file of the Proxy to the Subassembly.</param>
         private static void InitializeMethods(string dllFile)
         {
-            // Any load, lookup or construction failure is swallowed, leaving some fields null; the
-            // forwarding methods then throw NullReferenceException instead.
+            // A load, lookup or construction failure is thrown on with its cause, so the type
+            // initializer fails here rather than the forwarding methods.
             try
             {
                 Assembly asm = Assembly.LoadFrom(dllFile);
                 // The type name must match what the template declares after placeholder
-                // replacement; the true flag makes a mismatch throw, which is then caught below.
+                // replacement; the true flag makes a mismatch throw.
                 Type type = asm.GetType("Autodesk.SubassemblyComposer.CivilRuntime.Boordsteen_TYPE_I", true);
                 _DrawMethod = type.GetMethod("Draw");
                 _GetLogicalNamesMethod = type.GetMethod("GetLogicalNames");
@@ -96,8 +97,9 @@ namespace Subassembly
                 _GetOutputParametersMethod = type.GetMethod("GetOutputParameters");
                 _subassemblyProxy = Activator.CreateInstance(type);
             }
-            catch (Exception)
+            catch (Exception e)
             {
+                throw new ApplicationException("Failed to load the proxy from " + dllFile + "!", e);
             }
         }
         /// <summary>
@@ -119,9 +121,9 @@ namespace Subassembly
                 CompilerResults compileResults = provider.CompileAssemblyFromSource(cParams, sourceCodes);
                 if (compileResults.Errors.HasErrors)
                 {
-                    // The error collection's ToString gives only the type name, so the message
-                    // carries no compiler diagnostics.
-                    throw new ApplicationException("Failed to compile assembly from source!" + compileResults.Errors.ToString());
+                    string errors = string.Join(Environment.NewLine,
+                        compileResults.Errors.Cast<CompilerError>().Select(error => error.ToString()));
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
             finally

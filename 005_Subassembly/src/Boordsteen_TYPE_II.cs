@@ -1,6 +1,7 @@
 using System;
 using System.Reflection;
 using System.IO;
+using System.Linq;
 using System.CodeDom.Compiler;
 using Microsoft.CSharp;
 
@@ -51,7 +52,11 @@ namespace Subassembly
 						forceCompile = true;
 				}
 				else
-					return;  			
+				{
+					// No template to rebuild from, so the existing library is loaded as it is.
+					InitializeMethods(dllFilePath);
+					return;
+				}
 			}
 			else
 			{
@@ -99,8 +104,10 @@ namespace Subassembly
 				// A single shared instance serves every call made through any proxy object.
 				_subassemblyProxy = Activator.CreateInstance(type);
 			}
-			catch (System.Exception)
-			{ }
+			catch (System.Exception e)
+			{
+				throw new ApplicationException("Failed to load the proxy from " + dllFile + "!", e);
+			}
 		}
 
 		// This method compiles the source codes of the subassembly class.
@@ -116,7 +123,9 @@ namespace Subassembly
 				CompilerResults results = codeProvider.CompileAssemblyFromSource(options, sourceCodes);				
 				if (results.Errors.HasErrors)
 				{
-					throw new ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+					string errors = string.Join(Environment.NewLine,
+						results.Errors.Cast<CompilerError>().Select(error => error.ToString()));
+					throw new ApplicationException("Failed to compile assembly from source!" + errors);
 				}
 				
 			}
