@@ -148,10 +148,10 @@ Public Class ALVAVEX_FunctiesSurfaces
                         End If
                     End If
                     If breaklineVertices.Item(j) = edge.Vertex2.Location Then
-                        ' This case applies only when j has neighbours on both sides (0 < j <
-                        ' Count-1), and it accepts Vertex1 either before or after Vertex2.
-                        If breaklineVertices.Count - 1 >= j + 1 And j > 0 Then
-                            If edge.Vertex1.Location = breaklineVertices.Item(j + 1) Or edge.Vertex1.Location = breaklineVertices.Item(j - 1) Then
+                        ' This case applies when j has a next vertex, and it accepts Vertex1
+                        ' after Vertex2, or before it when j has a previous vertex too.
+                        If breaklineVertices.Count - 1 >= j + 1 Then
+                            If edge.Vertex1.Location = breaklineVertices.Item(j + 1) OrElse (j > 0 AndAlso edge.Vertex1.Location = breaklineVertices.Item(j - 1)) Then
                                 Vertix2Collection = True
                                 Vertix1Collection = True
                             Else

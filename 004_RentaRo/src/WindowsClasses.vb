@@ -43,8 +43,8 @@ Public Class WindowsClasses
         Dim Str As String
 
         Version = Assembly.GetExecutingAssembly.GetName.Version
-        ' Minor and Build are joined with no separator, so version 1.2.3 gives "1.23".
-        Str = Version.Major.ToString + "." + Version.Minor.ToString + Version.Build.ToString
+        ' Major, Minor and Build, so version 1.2.3 gives "1.2.3".
+        Str = Version.Major.ToString + "." + Version.Minor.ToString + "." + Version.Build.ToString
         Return Str
 
     End Function

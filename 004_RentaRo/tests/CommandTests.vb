@@ -9,7 +9,7 @@ Public Class CommandTests
         Dim db As Database = NewDrawing()
         Dim pl As Polyline3d = MxString(db, Nothing, P(0, 0), P(1, 1))
         Dim surf As TinSurface = Add(db, Square(Square(New TinSurface With {.Name = "Grond"}, 0), 100))
-        surf.BreaklinesDefinition.Add(New SurfaceOperationAddBreakline From {New SurfaceBreakline(New Point3dCollection({P(100, 0), P(110, 0)}))})
+        surf.BreaklinesDefinition.Add(New SurfaceOperationAddBreakline From {New SurfaceBreakline(New Point3dCollection({P(110, 0), P(100, 0)}))})
         Answer(pl.Id.Handle, "Grond", "")
         Call New Master().ALVAVEX_TrimSurface()
         Assert.Contains("Geselecteerd object is geen TINSurface!", CommandLine)

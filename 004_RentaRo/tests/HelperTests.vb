@@ -74,6 +74,6 @@ Public Class HelperTests
         Dim stamp As Date = WindowsClasses.GetCurrentDateAndTime()
         Assert.InRange(stamp, before, Date.Now)
         Assert.Equal(Environment.UserName, WindowsClasses.GetUserId())
-        Assert.Equal("1.00", WindowsClasses.VersionNumber())
+        Assert.Equal("1.0.0", WindowsClasses.VersionNumber())
     End Sub
 End Class

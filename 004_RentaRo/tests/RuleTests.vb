@@ -39,8 +39,7 @@ Public Class RuleTests
         Dim edge As TinSurfaceEdge = Square(New TinSurface, 0).Triangles.First().Edge1
         Assert.True(Holds(edge, {P(-5, 0), P(0, 0), P(10, 0)}))
         Assert.True(Holds(edge, {P(20, 0), P(10, 0), P(0, 0)}))
-        ' Reversed, the edge's second vertex needs a neighbour on both sides.
-        Assert.False(Holds(edge, {P(10, 0), P(0, 0)}))
+        Assert.True(Holds(edge, {P(10, 0), P(0, 0)}))
         Assert.False(Holds(edge, {P(-5, 0), P(0, 0)}, {P(10, 0), P(20, 0)}))
         Assert.False(Holds(edge, {P(0, 0), P(5, 1)}))
     End Sub
