@@ -334,11 +334,10 @@ Public Class C3D_Functions
                         nuvorigZ = row.Item(0)
                         Dim volgendL As Short = 1
                         Dim switch As Boolean = False
-                        ' Scans forward from the candidate row. A row with no name stops the scan
-                        ' and keeps the result so far; with no match yet, there is no boundary. A
-                        ' different name rejects the candidate. Reading past the last row throws,
-                        ' which ends the whole loop in the message box.
-                        While volgendL <= ControleDieptelaagdikte
+                        ' Scans forward from the candidate row. A row with no name, or the end of the
+                        ' table, stops the scan and keeps the result so far; with no match yet, there
+                        ' is no boundary. A different name rejects the candidate.
+                        While volgendL <= ControleDieptelaagdikte AndAlso ix + volgendL < GEFWaarden.Rows.Count
                             Dim volgendeRow As DataRow = GEFWaarden.Rows.Item(ix + volgendL)
                             If IsDBNull(volgendeRow.Item(4)) Then
                                 Exit While
@@ -422,15 +421,13 @@ Public Class C3D_Functions
             ' The local LP hides the shared GEFAnalyser.LP, so the source is written in full. A
             ' value without "/" has no LP(1), so the profile view search throws.
             LP = GEFAnalyser.LP.Split("/")
-            Dim acadDocLock As DocumentLock = AcadDoc.LockDocument()
+            Using acadDocLock As DocumentLock = AcadDoc.LockDocument()
             Using m_tr As Autodesk.AutoCAD.DatabaseServices.Transaction = m_tm.StartTransaction
                 Dim acadObjAlignment As Autodesk.Civil.DatabaseServices.Alignment = Nothing
                 Dim acadObjProfileView As Autodesk.Civil.DatabaseServices.ProfileView = Nothing
                 ' Zoek de alignment met de aangegeven naam aan de hand van het eerste deel van LP
                 Dim alignmentID As ObjectId
-                ' When no name matches, the variables hold the last alignment and profile view
-                ' visited, not Nothing. Only an empty list leaves them Nothing, and then the use
-                ' below throws.
+                ' When no name matches, the variables are left Nothing, and the use below throws.
                 For Each alignmentID In CivilDoc.GetAlignmentIds    ' alle alignments af.
                     acadObjAlignment = alignmentID.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                     If acadObjAlignment.Name = LP(0).ToString Then ' Alignment gevonden; haal Profiles op
@@ -441,9 +438,11 @@ Public Class C3D_Functions
                             If acadObjProfileView.Name = LP(1).ToString Then
                                 Exit For
                             End If
+                            acadObjProfileView = Nothing
                         Next
                         Exit For
                     End If
+                    acadObjAlignment = Nothing
                 Next
                 Dim X As Double
                 Dim Z As Double
@@ -453,7 +452,7 @@ Public Class C3D_Functions
                 ' is used below.
                 acadObjAlignment.StationOffset(oPoint.Easting, oPoint.Northing, Z, X)
                 ' A point below the view's lowest elevation has no place in the graph. Exiting
-                ' inside the Using ends the transaction uncommitted.
+                ' inside the Using ends the transaction uncommitted and then releases the lock.
                 If acadObjProfileView.ElevationMin > oPoint.Elevation Then
                     MsgBox("Het lengteprofiel heeft een bereik dat kleiner is dan dan de sondeerdiepte. De puntprojectie kan niet uitgevoerd worden.")
                     Exit Function
@@ -492,7 +491,7 @@ Public Class C3D_Functions
                 m_tr.AddNewlyCreatedDBObject(ptDescZ, True)
                 m_tr.Commit()
             End Using
-            acadDocLock.Dispose()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
             Exit Function
@@ -547,7 +546,7 @@ Public Class C3D_Functions
             End If
         End Using
         acadDocLock.Dispose()
-        Dim acadDocLock3 As DocumentLock = AcadDoc.LockDocument()
+        Using acadDocLock3 As DocumentLock = AcadDoc.LockDocument()
         Using m_tr3 As Autodesk.AutoCAD.DatabaseServices.Transaction = m_tm.StartTransaction
             Dim adDb As Autodesk.AutoCAD.DatabaseServices.Database = AcadDoc.Database
             ' This setting applies to the whole drawing; ProjectC3DPointsOnProfileView sets it to
@@ -578,14 +577,15 @@ Public Class C3D_Functions
                                 Dim zaproView As Autodesk.Civil.DatabaseServices.Styles.ProfileViewStyle = AcadProfile.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                 ' Depths are multiplied by the view style's vertical exaggeration
                                 ' so the curves match the profile's vertical scale. If no view
-                                ' name matches, scaleFs stays 0 and every point falls on the
-                                ' ground line.
+                                ' name matches, the view is left Nothing and the use below throws.
                                 scaleFs = zaproView.GraphStyle.VerticalExaggeration
                                 Exit For
                             End If
+                            acadObjProfileView = Nothing
                         Next
                         Exit For
                     End If
+                    acadObjAlignment = Nothing
                 Next
                 ' climb receives the station. The ground level ZCoord at that station gives proX
                 ' and proY, the origin of all curves and scales.
@@ -841,9 +841,8 @@ Public Class C3D_Functions
                         Sondeerpunt(0) = proX + ((GEFAnalyser.QcSCale * 4) * ix)
                         Sondeerpunt(1) = proY + 1.5
                         Sondeerpunt(2) = 0
-                        ' Labels show 4 * ix * QcSCale, rounded to whole numbers by CInt (halves
-                        ' go to even). E.g. QcSCale 0.5 gives 0, 2, 4, 6.
-                        SondeerTekst = CInt(4 * (ix * GEFAnalyser.QcSCale))
+                        ' Labels show the qc value of each tick, 4 * ix, whatever QcSCale is.
+                        SondeerTekst = 4 * ix
                         SondeerTekstB.TextString = SondeerTekst
                         SondeerTekstB.Position = New Point3d(Sondeerpunt(0), Sondeerpunt(1), Sondeerpunt(2))
                         SondeerTekstB.Height = 1.0
@@ -882,9 +881,8 @@ Public Class C3D_Functions
                         LFPunt(0) = proX + ((GEFAnalyser.LfScale * 4) * ix)
                         LFPunt(1) = proY + 5.5
                         LFPunt(2) = 0
-                        ' These labels are not rounded, so fractions can appear, written with the
-                        ' current culture's decimal separator.
-                        SondeerTekst = 4.0 * (ix * GEFAnalyser.LfScale)
+                        ' Labels show the friction value of each tick, 4 * ix, whatever LfScale is.
+                        SondeerTekst = 4.0 * ix
                         SondeerTekstLF.TextString = SondeerTekst
                         SondeerTekstLF.Position = New Point3d(LFPunt(0), LFPunt(1), LFPunt(2))
                         SondeerTekstLF.Height = 1.0
@@ -929,7 +927,8 @@ Public Class C3D_Functions
                         FSPoint(0) = proX + (((4 * ix) * GEFAnalyser.FsScale / 100))
                         FSPoint(1) = proY + 9.5
                         FSPoint(2) = 0
-                        SondeerTekst = 4 * ((ix * (GEFAnalyser.FsScale)) / 100)
+                        ' Labels show the friction number of each tick, 4 * ix, whatever FsScale is.
+                        SondeerTekst = 4 * ix
                         SondeerTekstFS.TextString = SondeerTekst
                         SondeerTekstFS.Position = New Point3d(FSPoint(0), FSPoint(1), FSPoint(2))
                         SondeerTekstFS.Height = 1.0
@@ -1060,7 +1059,7 @@ Public Class C3D_Functions
             ' This commits even when the block already existed, in which case nothing has changed.
             m_tr3.Commit()
         End Using
-        acadDocLock3.Dispose()
+        End Using
     End Function
     ''' <summary>
     ''' Creates point group "Testgroep" for raw descriptions starting with "PT". Unlike

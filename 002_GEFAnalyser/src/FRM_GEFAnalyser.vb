@@ -218,6 +218,8 @@ Public Class FRM_GEFAnalyser
         Dim GEFPReader As Boolean
         Dim result As Boolean
         n = 0
+        ' The files of an earlier import are dropped, so only what is checked now is imported.
+        GEFFiles = Nothing
         For i = 0 To ListView_GEF.Items.Count - 1
             If ListView_GEF.Items(i).Checked = True Then
                 ' Each checked item grows GEFFiles by one, in list order. For example, checking
@@ -240,7 +242,7 @@ Public Class FRM_GEFAnalyser
 
             If Chk_TekenInLengteProfiel.Checked And CBO_As_Lengteprofiel.SelectedItem = "" Then
                 MsgBox("U moet een as en lengteprofiel selecteren in combinatie met de gekozen opties.")
-
+                Exit Sub
 
             End If
             Dim MaxBestand As Short

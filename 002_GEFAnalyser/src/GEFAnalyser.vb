@@ -21,15 +21,17 @@ Public Class GEFAnalyser
             ' The content folder comes from HKLM under the current product's root key.
             ' CONFIG_LOCATION is appended with no separator, so the registry value has to end in a
             ' backslash. If the subkey is missing, OpenSubKey returns Nothing and this line
-            ' throws.
-            ConfigFile = CStr(regkey.OpenSubKey(autocadRegkey).GetValue("AECCContent_Dir")) & CONFIG_LOCATION
+            ' throws. The subkey is closed again after the read.
+            Using contentKey As RegistryKey = regkey.OpenSubKey(autocadRegkey)
+                ConfigFile = CStr(contentKey.GetValue("AECCContent_Dir")) & CONFIG_LOCATION
+            End Using
         End Get
     End Property
 
     ''' <summary>
-    ''' These shared fields carry state between files. ImportGEF resets only the column names and
-    ''' GEFWaarden, so a file without #XYID or #ZID keeps the coordinates of the file read before
-    ''' it.
+    ''' These shared fields carry state between files. ImportGEF resets the column names,
+    ''' GEFWaarden, the coordinates and the void values, so a file without #XYID or #ZID has
+    ''' coordinates 0, which the import form asks for.
     ''' </summary>
     Public Shared GEFFiles() As String, GEFFolder As String, ColorLokaleWrijving As Drawing.Color, ColorWrijvingsgetal As Drawing.Color, ColorText As Drawing.Color, g_alignArr() As Object, ColorPuntDruk As Drawing.Color, AnalyseTabel As System.Data.DataTable, DrawGrid As Boolean, GEFWaarden As System.Data.DataTable, H_PuntDruk As String, Laagdikte As Double, H_FS As String, H_Grondsoort As String, Controlediepte As Object, H_Index As String, H_LokaleWrijving As String, H_SondeerLengte As String, LP As String, XCoord As Double, YCoord As Double, ZCoord As Double, LfScale As Double, QcSCale As Double, teksthoogte As Double, tekenQC As Boolean, tekenLF As Boolean, QCLayer As String, LFLayer As String, TextLayer As String, Aantalkolommen As Short, ColumnVoid() As Double, FsScale As Double, tekenFS As Boolean, FSLayer As String
     'Declare commandmethods 
@@ -77,16 +79,17 @@ End Class
 Public Class ImportGEF
     ''' <summary>
     ''' With exponent "000" the mantissa is returned unchanged. Otherwise it is scaled: ("1.234",
-    ''' "+", "002") gives 123.4 and ("1.234", "-", "002") gives 0.01234.
+    ''' "+", "002") gives 123.4 and ("1.234", "-", "002") gives 0.01234. GEF numbers always have a
+    ''' decimal point, whatever the regional settings, so they are read with the invariant culture.
     ''' </summary>
     Public Shared Function GEFWaarde(ByVal GEFInput, ByVal GEFSign, ByVal GEFExponent) As Double
         If GEFExponent = "000" Then 'GEFExponent=000 omdat er juist is de waarde in is gevoerd ipv de exponent
-            GEFWaarde = CDbl(GEFInput)
+            GEFWaarde = Double.Parse(GEFInput, Globalization.CultureInfo.InvariantCulture)
         Else
             If GEFSign = "+" Then
-                GEFWaarde = CDbl(GEFInput) * 10 ^ CInt(GEFExponent)
+                GEFWaarde = Double.Parse(GEFInput, Globalization.CultureInfo.InvariantCulture) * 10 ^ CInt(GEFExponent)
             Else
-                GEFWaarde = CDbl(GEFInput) * 10 ^ (-1 * CInt(GEFExponent))
+                GEFWaarde = Double.Parse(GEFInput, Globalization.CultureInfo.InvariantCulture) * 10 ^ (-1 * CInt(GEFExponent))
             End If
         End If
     End Function
@@ -110,6 +113,10 @@ Public Class ImportGEF
             H_PuntDruk = "PuntDruk"
             H_SondeerLengte = "SondeerLengte"
             H_FS = "FS"
+            XCoord = 0
+            YCoord = 0
+            ZCoord = 0
+            ColumnVoid = {-9999, -9999, -9999, -9999, -9999, -9999, -9999, -9999}
 
             'Step 2c: Create data table for GEF file
             GEFWaarden = New System.Data.DataTable
@@ -137,7 +144,7 @@ Public Class ImportGEF
 
 
             'Step 3: Read file for headers and data
-            Dim CurrentStreamReader As New IO.StreamReader(GEFFolder & "\" & CurrentFile) 'Read GEF file
+            Using CurrentStreamReader As New IO.StreamReader(GEFFolder & "\" & CurrentFile) 'Read GEF file
             While CurrentStreamReader.EndOfStream <> True
                 Dim GEFSourceString As String = CurrentStreamReader.ReadLine
                 If GEFSourceString.StartsWith("#") = True Then
@@ -146,11 +153,11 @@ Public Class ImportGEF
                     Try
                         If GEFSourceString.StartsWith("#FIRSTSCAN") Then
                             ' Takes everything after the first "=" with leading spaces trimmed. If
-                            ' parsing fails the exception is swallowed and FirstScan keeps its
-                            ' earlier value, 0 if none was set.
+                            ' parsing fails the file is not imported.
                             FirstScan = CInt(GEFSourceString.Substring(GEFSourceString.IndexOf("=") + 1, GEFSourceString.Length - GEFSourceString.IndexOf("=") - 1).TrimStart)
                         End If
                     Catch ex As System.Exception
+                        Return False
                     End Try
                     'Get the last scanned line
                     Try
@@ -158,6 +165,7 @@ Public Class ImportGEF
                             LastScan = CInt(GEFSourceString.Substring(GEFSourceString.IndexOf("=") + 1, GEFSourceString.Length - GEFSourceString.IndexOf("=") - 1).TrimStart)
                         End If
                     Catch ex As System.Exception
+                        Return False
                     End Try
                     'Get the XY Coordinates from the GEF file
                     Try
@@ -165,15 +173,15 @@ Public Class ImportGEF
                             Dim temp() As String = GEFSourceString.Split(CChar(",")) 'Extract the XY from the gefsourcestring
                             ' X and Y are the second and third comma-separated fields. The first
                             ' field is skipped.
-                            XCoord = CDbl(temp(1).TrimStart)
-                            YCoord = CDbl(temp(2).TrimStart)
+                            XCoord = Double.Parse(temp(1).TrimStart, Globalization.CultureInfo.InvariantCulture)
+                            YCoord = Double.Parse(temp(2).TrimStart, Globalization.CultureInfo.InvariantCulture)
                         End If
                     Catch ex As System.Exception
                     End Try
                     'Get Z-coordinates
                     Try
                         If GEFSourceString.StartsWith("#ZID") Then
-                            ZCoord = CDbl(GEFSourceString.Split(CChar(","))(1).TrimStart)
+                            ZCoord = Double.Parse(GEFSourceString.Split(CChar(","))(1).TrimStart, Globalization.CultureInfo.InvariantCulture)
                         End If
                     Catch ex As System.Exception
                     End Try
@@ -194,7 +202,7 @@ Public Class ImportGEF
                                 ' "999". That is why the column number is temp(1) and the value is
                                 ' temp(3). Column numbers are 1-based.
                                 Dim temp() As String = GEFSourceString.Split(CChar(" "), CChar(",")) 'Extract the column number and void value from the gefsourcestring
-                                Dim Kolomnr As Short = CDbl(temp(1).TrimStart), Waarde As Double = CDbl(temp(3).TrimStart) 'Get column number
+                                Dim Kolomnr As Short = CDbl(temp(1).TrimStart), Waarde As Double = Double.Parse(temp(3).TrimStart, Globalization.CultureInfo.InvariantCulture) 'Get column number
                                 ColumnVoid(Kolomnr - 1) = Waarde
                             End If
                         End If
@@ -271,10 +279,10 @@ Public Class ImportGEF
                                 Else
                                     ' Negative depths are stored as positive. Values in exponent
                                     ' form are not flipped.
-                                    If CDbl(Waarde) < 0 Then
-                                        newRow(H_SondeerLengte) = -CDbl(Waarde)
+                                    If Double.Parse(Waarde, Globalization.CultureInfo.InvariantCulture) < 0 Then
+                                        newRow(H_SondeerLengte) = -Double.Parse(Waarde, Globalization.CultureInfo.InvariantCulture)
                                     Else
-                                        newRow(H_SondeerLengte) = Waarde
+                                        newRow(H_SondeerLengte) = Double.Parse(Waarde, Globalization.CultureInfo.InvariantCulture)
                                     End If
                                 End If
 
@@ -284,7 +292,7 @@ Public Class ImportGEF
                                     Dim Exponent As String = Waarde.Substring(Waarde.Length - 3, 3), sign As String = Waarde.Substring(Waarde.IndexOf("e") + 1, 1)
                                     newRow(H_PuntDruk) = GEFWaarde(Waarde.Substring(0, Waarde.Length - 5), sign, Exponent)
                                 Else
-                                    newRow(H_PuntDruk) = Waarde
+                                    newRow(H_PuntDruk) = Double.Parse(Waarde, Globalization.CultureInfo.InvariantCulture)
                                 End If
 
                                 'Get lokale wrijving
@@ -294,7 +302,7 @@ Public Class ImportGEF
                                         Dim Exponent As String = Waarde.Substring(Waarde.Length - 3, 3), sign As String = Waarde.Substring(Waarde.IndexOf("e") + 1, 1)
                                         newRow(H_LokaleWrijving) = GEFWaarde(Waarde.Substring(0, Waarde.Length - 5), sign, Exponent)
                                     Else
-                                        newRow(H_LokaleWrijving) = Waarde
+                                        newRow(H_LokaleWrijving) = Double.Parse(Waarde, Globalization.CultureInfo.InvariantCulture)
                                     End If
 
                                     ' A zero cone resistance would divide by zero. Friction equal
@@ -319,6 +327,7 @@ Public Class ImportGEF
                     End If
                 End If
             End While
+            End Using
             Laagdikte = 1
             If GEFWaarden.Rows.Count > 2 Then
                 ' Layer thickness is the depth step between the second and third rows, for example

@@ -18,14 +18,13 @@ Public Class MateriaalToekenning
 
             'Overzicht grondsoorten aanvullen vanuit configuratie
             Dim BestandConfig As String = ConfigFile
-            Dim sr As New StreamReader(BestandConfig)
+            Using sr As New StreamReader(BestandConfig)
             Dim Lijn As String
             Dim ATRij As DataRow
             While Not sr.EndOfStream
                 Lijn = sr.ReadLine
-                ' Lines starting with "!" are skipped as comments. An empty line throws here,
-                ' which makes the method return False.
-                If Lijn.Substring(0, 1) <> "!" Then
+                ' Blank lines are skipped, and so are lines starting with "!", which are comments.
+                If Lijn.Trim <> "" AndAlso Lijn.Substring(0, 1) <> "!" Then
                     Dim RijInfo() As String = Lijn.Split(";"c)
                     ATRij = AnalyseTabel.NewRow()
                     ' The file value is divided by 100 before use, so 250 in the file is compared
@@ -40,6 +39,7 @@ Public Class MateriaalToekenning
 
                 End If
             End While
+            End Using
 
             'Controle inhoud AT
             For Each ATR As DataRow In AnalyseTabel.Rows

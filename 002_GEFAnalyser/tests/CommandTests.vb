@@ -42,6 +42,9 @@ Public Class CommandTests
             BrowseAndCheck(frm, "S01.gef", Sondering)
             frm.CHK_Civil3DPoints.Checked = True
             Assert.Empty(WithDialogs(Sub() frm.BTN_Importeer.PerformClick()))
+            ' With the list cleared, the files of the earlier import are not imported again.
+            frm.BTN_WisLijst.PerformClick()
+            Assert.Equal({"U heeft geen GEF bestanden geselecteerd voor de import"}, WithDialogs(Sub() frm.BTN_Importeer.PerformClick()))
         End Using
         Assert.Equal({"Zand", "Zand-Los", "Klei-Slap", "Klei-Zandig", "Veen", "Leem-Stijf"}, Entities(Of PointGroup).Select(Function(g) g.Name))
         Dim points As List(Of CogoPoint) = Entities(Of CogoPoint)()
@@ -73,6 +76,9 @@ Public Class CommandTests
             frm.CHK_Civil3DPoints.Checked = True
             frm.Chk_TekenInLengteProfiel.Checked = True
             frm.CHK_Puntprojectie.Checked = True
+            ' Without a profile view nothing is imported.
+            Assert.Equal({"U moet een as en lengteprofiel selecteren in combinatie met de gekozen opties."}, WithDialogs(Sub() frm.BTN_Importeer.PerformClick()))
+            Assert.Empty(Entities(Of CogoPoint))
             frm.CBO_As_Lengteprofiel.SelectedItem = "As/PV"
             Assert.Empty(WithDialogs(Sub() frm.BTN_Importeer.PerformClick()))
         End Using
@@ -94,6 +100,7 @@ Public Class CommandTests
             frm.CBO_As_Lengteprofiel.SelectedItem = "As/PV"
             frm.CBO_Puntdruk_Laag.SelectedItem = "Grond"
             frm.TXT_Pundruk_HSchaal.Text = "2"
+            frm.TXT_Wrijvingsgetal_HSchaal.Text = "200"
             frm.TXT_Teksthoogte.Text = "3"
             Assert.Empty(WithDialogs(Sub() frm.BTN_Importeer.PerformClick()))
         End Using
@@ -105,8 +112,11 @@ Public Class CommandTests
         Dim qc As Polyline = lines.Single(Function(l) l.Layer = "Grond")
         Assert.Equal("RGB 255,0,0", qc.Color.ToString())
         Assert.Equal({New Point2d(100, 522), New Point2d(100, 521), New Point2d(120, 520)}, Enumerable.Range(0, 3).Select(Function(i) qc.GetPoint2dAt(i)))
-        ' qc scale: labels every 4 * QcSCale up to 24, ticks offset to the right at 108, 116, 124.
-        Assert.Equal({"0", "8", "16", "24"}, texts.Where(Function(t) t.Position.Y = 523.5).Select(Function(t) t.TextString))
+        ' qc scale: ticks every 4 * QcSCale up to 24, offset to the right at 108, 116, 124, labelled
+        ' with the qc value up to 12; the LF and FS scales label their first tick 4 too.
+        Assert.Equal({"0", "4", "8", "12"}, texts.Where(Function(t) t.Position.Y = 523.5).Select(Function(t) t.TextString))
+        Assert.Equal({"0", "4"}, texts.Where(Function(t) t.Position.Y = 527.5).Select(Function(t) t.TextString))
+        Assert.Equal({"0", "4"}, texts.Where(Function(t) t.Position.Y = 531.5).Select(Function(t) t.TextString))
         Assert.Equal({108.0, 116.0, 124.0}, lines.Where(Function(l) l.NumberOfVertices = 2 AndAlso l.GetPoint2dAt(0).Y = 522.75 AndAlso l.GetPoint2dAt(0).X > 100).Select(Function(l) l.GetPoint2dAt(0).X))
         Assert.Equal(3.0, texts.Single(Function(t) t.TextString = "Conusweerstand (MPA)").Height)
         Assert.Contains(texts, Function(t) t.TextString = "S01.gef" AndAlso t.Position = New Point3d(80, 535, 0))
@@ -157,8 +167,12 @@ Public Class CommandTests
     <Fact> Public Sub GefWithoutCoordinates_AsksForThemAndTakesAPickedPoint()
         NewDrawing("7,8,9")
         Using frm As FRM_GEFAnalyser = OpenImportForm()
-            BrowseAndCheck(frm, "S01.gef", GefKop & GefData)
             frm.CHK_Civil3DPoints.Checked = True
+            ' The coordinates of a file imported before are not taken over.
+            BrowseAndCheck(frm, "S00.gef", Sondering)
+            WithDialogs(Sub() frm.BTN_Importeer.PerformClick())
+            frm.BTN_WisLijst.PerformClick()
+            BrowseAndCheck(frm, "S01.gef", GefKop & GefData)
             Dim shown As String = Nothing
             WithDialogs(Sub() frm.BTN_Importeer.PerformClick(),
                         Sub(f)
@@ -171,7 +185,7 @@ Public Class CommandTests
             Assert.True(frm.Enabled, "the import form takes clicks again once the coordinates are given")
         End Using
         Assert.Equal({7.0, 8.0, 9.0}, {XCoord, YCoord, ZCoord})
-        Dim zand As CogoPoint = Entities(Of CogoPoint).First()
+        Dim zand As CogoPoint = Entities(Of CogoPoint)(3)
         Assert.Equal(New Point3d(7, 8, 8), New Point3d(zand.Easting, zand.Northing, zand.Elevation))
     End Sub
 End Class

@@ -24,12 +24,22 @@ Public Class RuleTests
 
     <Fact> Public Sub ImportGEFBestand_ReadsTheScanWindowWithVoidsExponentsAndNegativeDepths()
         NewDrawing()
-        Assert.True(ImportGEF.ImportGEFBestand(GefFile(Venster), False))
+        ' GEF numbers have a decimal point also where the regional settings use a comma.
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("nl-NL")
+        Dim gef As String = GefFile("#XYID= 31000, 100.5, 200.25" & vbLf & "#ZID= 31000, 1.5" & vbLf & Venster)
+        Assert.True(ImportGEF.ImportGEFBestand(gef, False))
         Assert.Equal({1.0, 1.5, 2.5}, GEFWaarden.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r(H_SondeerLengte))))
         Assert.Equal({25.0, 5.0, 4.0}, GEFWaarden.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r(H_PuntDruk))))
         Assert.Equal({0.0, 0.02, 0.01}, GEFWaarden.Rows.Cast(Of DataRow).Select(Function(r) Math.Round(CDbl(r(H_FS)), 10)))
+        Assert.Equal({100.5, 200.25, 1.5}, {XCoord, YCoord, ZCoord})
         Assert.Equal(3, Aantalkolommen)
         Assert.Equal(1.0, Laagdikte)
+        ' The file is closed again, so it can be written.
+        File.AppendAllText(Path.Combine(GEFFolder, gef), vbLf)
+        ' A file without #COLUMNVOID does not keep the void value of the file before it.
+        ImportGEF.ImportGEFBestand(GefFile(Venster.Replace("3, -9999", "3, 0.04")), False)
+        Assert.True(ImportGEF.ImportGEFBestand(GefFile(Venster.Replace("#COLUMNVOID= 3, -9999" & vbLf, "")), False))
+        Assert.Equal(0.01, CDbl(GEFWaarden.Rows(2)(H_FS)), 10)
     End Sub
 
     <Fact> Public Sub ImportGEFBestand_DefinitionOnlyStopsAfterTwoDataLines()
@@ -63,12 +73,17 @@ Public Class RuleTests
         Assert.Equal({"", "Zand", "Zand-Los", "", "Leem-Stijf"}, GEFWaarden.Rows.Cast(Of DataRow).Select(Function(r) r(H_Grondsoort).ToString()))
     End Sub
 
-    <Fact> Public Sub FillAnalyseTabel_ShowsWhyAnUnreadableConfigFails()
+    <Fact> Public Sub FillAnalyseTabel_SkipsBlankLinesAndShowsWhyAnUnreadableConfigFails()
         NewDrawing()
         Dim empty As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(empty)
+        Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(empty, CONFIG_LOCATION.Replace("\", "/"))))
         SetContentDir(empty & Path.DirectorySeparatorChar)
-        Dim result As Boolean = True
+        File.WriteAllText(ConfigFile, File.ReadAllText(Path.Combine(ContentDir, CONFIG_LOCATION)) & vbLf & vbLf)
+        Dim result As Boolean
+        Assert.Empty(WithDialogs(Sub() result = MateriaalToekenning.FillAnalyseTabel()))
+        Assert.True(result)
+        Assert.Equal(18, AnalyseTabel.Rows.Count)
+        File.Delete(ConfigFile)
         Dim texts As List(Of String) = WithDialogs(Sub() result = MateriaalToekenning.FillAnalyseTabel())
         Assert.False(result)
         Assert.Contains("GEFAnalyser.Config", texts.Single())
@@ -79,8 +94,9 @@ Public Class RuleTests
         ImportGEF.ImportGEFBestand(GefFile(Venster), False)
         GEFWaarden.Rows.Clear()
         GEFWaarden.Columns.Add(H_Grondsoort)
-        ' Two Veen rows are fewer than the window of Ceiling(1.0 / 0.5) = 2 rows that must follow.
-        Dim labels() As String = {"Zand", "Zand", "Zand", "Veen", "Veen", "Zand", "Zand", "Zand", "Klei-Slap", "Klei-Slap", "Klei-Slap", "Klei-Slap"}
+        ' Two Veen rows are fewer than the window of Ceiling(1.0 / 0.5) = 2 rows that must follow;
+        ' at the end of the table, the rows that are left are enough.
+        Dim labels() As String = {"Zand", "Zand", "Zand", "Veen", "Veen", "Zand", "Zand", "Zand", "Klei-Slap", "Klei-Slap", "Klei-Slap", "Klei-Slap", "Veen", "Veen"}
         For i As Integer = 0 To labels.Length - 1
             GEFWaarden.Rows.Add(0.5 * (i + 1), 1, 0.1, 0.1, labels(i))
         Next
@@ -88,12 +104,11 @@ Public Class RuleTests
         Laagdikte = 0.5
         ZCoord = 1
         Assert.Empty(WithDialogs(Sub() C3D_Functions.CreateC3DPoints(False)))
-        Dim point As CogoPoint = Entities(Of CogoPoint).Single()
-        Assert.Equal("Klei-Slap", point.RawDescription)
-        Assert.Equal(-3.5, point.Elevation)
+        Assert.Equal({"Klei-Slap", "Veen"}, Entities(Of CogoPoint).Select(Function(p) p.RawDescription))
+        Assert.Equal({-3.5, -5.5}, Entities(Of CogoPoint).Select(Function(p) p.Elevation))
     End Sub
 
-    <Fact> Public Sub ProjectC3DPointsOnProfileView_RefusesAPointBelowTheView()
+    <Fact> Public Sub ProfileView_RefusesAPointBelowItOrAViewThatIsNotThereAndReleasesTheDrawing()
         NewDrawing()
         LP = "As/PV"
         Dim point As CogoPoint
@@ -103,7 +118,16 @@ Public Class RuleTests
         End Using
         Dim texts As List(Of String) = WithDialogs(Sub() C3D_Functions.ProjectC3DPointsOnProfileView(point))
         Assert.StartsWith("Het lengteprofiel heeft een bereik", texts.Single())
+        Assert.Equal(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.NotLocked, AcadDoc.LockMode())
+        ' A view name that is not in the drawing, e.g. after a rename, is not taken for another view.
+        LP = "As/PX"
+        point.Elevation = 0
+        Assert.Single(WithDialogs(Sub() C3D_Functions.ProjectC3DPointsOnProfileView(point)))
+        ImportGEF.ImportGEFBestand(GefFile(Sondering), False)
+        Assert.Throws(Of NullReferenceException)(Sub() C3D_Functions.TekenGrafieken("T.gef"))
+        Assert.Equal(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.NotLocked, AcadDoc.LockMode())
         Assert.Empty(Entities(Of DBPoint))
         Assert.Empty(Entities(Of DBText))
+        Assert.Empty(Entities(Of BlockReference))
     End Sub
 End Class

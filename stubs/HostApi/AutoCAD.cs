@@ -569,9 +569,13 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
     public class TransactionManager : DatabaseServices.TransactionManager { }
 
+    public enum DocumentLockMode { NotLocked, Write }
+
     public sealed class DocumentLock : IDisposable
     {
-        public void Dispose() { }
+        Document document;
+        internal DocumentLock(Document document) { this.document = document; document.Locks++; }
+        public void Dispose() { if (document != null) document.Locks--; document = null; }
     }
 
     public class Document
@@ -580,7 +584,10 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public Database Database { get; }
         public Editor Editor { get; }
         public TransactionManager TransactionManager => (TransactionManager)Database.TransactionManager;
-        public DocumentLock LockDocument() => new DocumentLock();
+        internal int Locks;
+        public DocumentLock LockDocument() => new DocumentLock(this);
+        // The document stays locked until every lock that LockDocument gave is disposed.
+        public DocumentLockMode LockMode() => Locks > 0 ? DocumentLockMode.Write : DocumentLockMode.NotLocked;
     }
 
     public class DocumentCollection
