@@ -61,10 +61,7 @@ namespace Subassembly
                 codes = codes.Replace("%Version_Proxy%", "13.2.549.0");
 
                 // Add the assemblies those we should reference to.
-                string Assembly1 = "System.Windows.Forms.dll";
-                string Assembly2 = "Microsoft.CSharp.dll";
-                string Assembly3 = "System.dll";
-                string[] assemblies = { Assembly1, Assembly2, Assembly3 };
+                string[] assemblies = { "System.Windows.Forms.dll", "Microsoft.CSharp.dll", "System.dll" };
                 
                 // Deleted before compiling so a failed compile leaves no stale DLL; the next load
                 // then retries the build.
@@ -111,12 +108,11 @@ namespace Subassembly
         private static void CompileCodes(string sourceCodes, string[] assembliesReferenced,
             string outputDLLPath)
         {
-            // The true flag only asks for an in-memory assembly; the output path is still set, so
-            // the compiled DLL is written to disk and reused on later runs.
+            // The true flag asks for debug information; the compiled DLL is written to the output
+            // path and reused on later runs.
             CompilerParameters cParams = new CompilerParameters(assembliesReferenced, outputDLLPath, true);
             cParams.GenerateExecutable = false;
-            CSharpCodeProvider provider = new CSharpCodeProvider();
-            try
+            using (CSharpCodeProvider provider = new CSharpCodeProvider())
             {
                 CompilerResults compileResults = provider.CompileAssemblyFromSource(cParams, sourceCodes);
                 if (compileResults.Errors.HasErrors)
@@ -124,13 +120,6 @@ namespace Subassembly
                     string errors = string.Join(Environment.NewLine,
                         compileResults.Errors.Cast<CompilerError>().Select(error => error.ToString()));
                     throw new ApplicationException("Failed to compile assembly from source!" + errors);
-                }
-            }
-            finally
-            {
-                if(provider != null)
-                {
-                    ((IDisposable)provider).Dispose();
                 }
             }
         }
