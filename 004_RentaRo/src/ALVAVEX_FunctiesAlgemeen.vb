@@ -16,18 +16,15 @@ Public Class ALVAVEX_FunctiesAlgemeen
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function GetPoint() As Point3d
-        Dim s_Editor As Editor = CType(ALVAVEX_Editor(), Editor)
+        Dim s_Editor As Editor = ALVAVEX_Editor()
         Dim Ptopt As PromptPointOptions = New PromptPointOptions(vbLf & "Insertion Point: ")
 
         Dim Ptres As PromptPointResult
-        Dim userinput As Point3d
 
         Ptres = s_Editor.GetPoint(Ptopt.Message)
         ' The value is in current UCS coordinates, as the editor returns it. No transformation to
         ' WCS is applied here.
-        userinput = New Point3d(Ptres.Value.X, Ptres.Value.Y, Ptres.Value.Z)
-
-        GetPoint = userinput
+        GetPoint = Ptres.Value
     End Function
 
     ''' <summary>
@@ -42,7 +39,7 @@ Public Class ALVAVEX_FunctiesAlgemeen
             ' Point3d, the origin (0,0,0).
             If s_PER.Status = PromptStatus.OK Then
                 Dim blkRef As BlockReference = TryCast(s_Trans.GetObject(s_PER.ObjectId, OpenMode.ForRead), BlockReference)
-                GetBlockInsertionpoint = New Point3d(blkRef.Position.X, blkRef.Position.Y, blkRef.Position.Z)
+                GetBlockInsertionpoint = blkRef.Position
             End If
             ' The commit changes nothing in the drawing, because the block reference is only read.
             s_Trans.Commit()
@@ -223,7 +220,7 @@ Public Class ALVAVEX_FunctiesAlgemeen
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function ALVAVEX_GetSurfaceObjectIdByName(ByVal s_SurfaceNaam As String) As ObjectId
-        Dim s_CivilDoc As CivilDocument = CType(ALVAVEX_CivilDoc, CivilDocument)
+        Dim s_CivilDoc As CivilDocument = ALVAVEX_CivilDoc
 
         Dim s_SurfaceOIDcol As ObjectIdCollection = s_CivilDoc.GetSurfaceIds
         Dim s_SurfaceOID As ObjectId
@@ -255,7 +252,7 @@ Public Class ALVAVEX_FunctiesAlgemeen
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function ALVAVEX_GetAlignmentObjectIdByName(ByVal s_AlignmentNaam As String) As ObjectId
-        Dim s_CivilDoc As CivilDocument = CType(ALVAVEX_CivilDoc, CivilDocument)
+        Dim s_CivilDoc As CivilDocument = ALVAVEX_CivilDoc
         Dim s_AlignmentOIDcol As ObjectIdCollection = s_CivilDoc.GetAlignmentIds()
         Dim s_AlignmentOID As ObjectId
 
@@ -284,7 +281,7 @@ Public Class ALVAVEX_FunctiesAlgemeen
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function ALVAVEX_GetProfileObjectIdByName(ByVal s_AlignmentNaam As String, ByVal s_ProfileNaam As String) As ObjectId
-        Dim s_CivilDoc As CivilDocument = CType(ALVAVEX_CivilDoc, CivilDocument)
+        Dim s_CivilDoc As CivilDocument = ALVAVEX_CivilDoc
         Dim s_AlignmentOIDCol As ObjectIdCollection = s_CivilDoc.GetAlignmentIds
         Dim s_ProfielOID As ObjectId
 
@@ -324,7 +321,7 @@ Public Class ALVAVEX_FunctiesAlgemeen
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function ALVAVEX_GetSampleLineGroupObjectIdByName(ByVal s_AlignmentNaam As String, ByVal s_SampleLineGroupNaam As String) As ObjectId
-        Dim s_CivilDoc As CivilDocument = CType(ALVAVEX_CivilDoc, CivilDocument)
+        Dim s_CivilDoc As CivilDocument = ALVAVEX_CivilDoc
         Dim s_AlignmentOIDCol As ObjectIdCollection = s_CivilDoc.GetAlignmentIds
         Dim s_SampleLineGroupID As ObjectId
 
@@ -369,10 +366,9 @@ Public Class ALVAVEX_FunctiesAlgemeen
 
         Using s_Trans As Transaction = ALVAVEX_StartTrans()
 
-            Dim s_MxXdict As Xrecord = New Xrecord
             Dim s_ExtDict As DBDictionary = s_Trans.GetObject(s_MxPline.ExtensionDictionary, OpenMode.ForRead, False)
             ' The extension dictionary must hold the MXGENIO1 entry. The record is only read.
-            s_MxXdict = s_Trans.GetObject(s_ExtDict.GetAt("MXGENIO1"), OpenMode.ForRead, False)
+            Dim s_MxXdict As Xrecord = s_Trans.GetObject(s_ExtDict.GetAt("MXGENIO1"), OpenMode.ForRead, False)
 
             ' The record data text is split at ')'. At least four pieces are needed, and the
             ' fourth must have three or more characters, or the array index or Substring throws.

@@ -49,9 +49,9 @@ Public Class ALVAVEX_FunctiesSurfaces
                 Dim tsurf As TinSurface = TryCast(oSurfaceID.GetObject(OpenMode.ForWrite), TinSurface)
                 Dim FreeEdgesColl As IEnumerable(Of TinSurfaceEdge) = EdgesCollectionToTrim(tsurf.Triangles, 90)
 
-                For Each Edgge As TinSurfaceEdge In FreeEdgesColl
-                    If Not CheckEdgeAgainstSurfaceBreaklines(Edgge) Then
-                        EdgesForTrimming.Add(Edgge)
+                For Each FreeEdge As TinSurfaceEdge In FreeEdgesColl
+                    If Not CheckEdgeAgainstSurfaceBreaklines(FreeEdge) Then
+                        EdgesForTrimming.Add(FreeEdge)
                     End If
                 Next
                 Return EdgesForTrimming.ToArray()
@@ -73,29 +73,29 @@ Public Class ALVAVEX_FunctiesSurfaces
     Public Shared Function EdgesCollectionToTrim(TinSurfaceTriangles As IEnumerable(Of TinSurfaceTriangle), Optional dAngle As Double = 90) As IEnumerable(Of TinSurfaceEdge)
         Dim EdgesList As New List(Of TinSurfaceEdge)()
 
-        Dim Vertix1IsOutsideSurface As Boolean = False
-        Dim Vertix2IsOutsideSurface As Boolean = False
-        Dim Vertix3IsOutsideSurface As Boolean = False
+        Dim Edge1IsOnBorder As Boolean = False
+        Dim Edge2IsOnBorder As Boolean = False
+        Dim Edge3IsOnBorder As Boolean = False
 
         For Each triangle As TinSurfaceTriangle In TinSurfaceTriangles
             'check the number of triangles 
             'if there only on triangle found
             If triangle.Edge1.Triangle1 IsNot Nothing And triangle.Edge1.Triangle2 IsNot Nothing Then
             Else
-                Vertix1IsOutsideSurface = True
+                Edge1IsOnBorder = True
             End If
             'next edge condition
             If triangle.Edge2.Triangle1 IsNot Nothing And triangle.Edge2.Triangle2 IsNot Nothing Then
             Else
-                Vertix2IsOutsideSurface = True
+                Edge2IsOnBorder = True
             End If
             'next edge condition
             If triangle.Edge3.Triangle1 IsNot Nothing And triangle.Edge3.Triangle2 IsNot Nothing Then
             Else
-                Vertix3IsOutsideSurface = True
+                Edge3IsOnBorder = True
             End If
 
-            If Vertix1IsOutsideSurface = True Or Vertix2IsOutsideSurface = True Or Vertix3IsOutsideSurface = True Then
+            If Edge1IsOnBorder = True Or Edge2IsOnBorder = True Or Edge3IsOnBorder = True Then
 
                 Dim LargestAngleEdge As TinSurfaceEdge = getTriangleAngleByLengthOfEdges(triangle, dAngle)
                 If LargestAngleEdge IsNot Nothing Then
@@ -125,25 +125,25 @@ Public Class ALVAVEX_FunctiesSurfaces
         ' more breaklines (i).
         Dim BreaklinesColl As SurfaceDefinitionBreaklines = edge.Surface.BreaklinesDefinition
 
-        Dim Vertix1Collection As Boolean = False
-        Dim Vertix2Collection As Boolean = False
+        Dim Vertex1OnBreakline As Boolean = False
+        Dim Vertex2OnBreakline As Boolean = False
         For k As Integer = 0 To BreaklinesColl.Count() - 1
             For i As Integer = 0 To BreaklinesColl.Item(k).Count() - 1
                 Dim breaklineVertices As Point3dCollection = BreaklinesColl.Item(k).Item(i).Vertices
                 ' The flags are reset per breakline, so a match cannot combine vertices from two
                 ' breaklines.
-                Vertix1Collection = False
-                Vertix2Collection = False
+                Vertex1OnBreakline = False
+                Vertex2OnBreakline = False
                 For j As Integer = 0 To breaklineVertices.Count() - 1
                     ' First case: Vertex1 is at j and Vertex2 is at the next breakline vertex.
                     If breaklineVertices.Item(j) = edge.Vertex1.Location Then
                         If breaklineVertices.Count - 1 >= j + 1 Then
                             If edge.Vertex2.Location = breaklineVertices.Item(j + 1) Then
-                                Vertix2Collection = True
-                                Vertix1Collection = True
+                                Vertex2OnBreakline = True
+                                Vertex1OnBreakline = True
                             Else
-                                Vertix2Collection = False
-                                Vertix1Collection = False
+                                Vertex2OnBreakline = False
+                                Vertex1OnBreakline = False
                             End If
                         End If
                     End If
@@ -152,15 +152,15 @@ Public Class ALVAVEX_FunctiesSurfaces
                         ' after Vertex2, or before it when j has a previous vertex too.
                         If breaklineVertices.Count - 1 >= j + 1 Then
                             If edge.Vertex1.Location = breaklineVertices.Item(j + 1) OrElse (j > 0 AndAlso edge.Vertex1.Location = breaklineVertices.Item(j - 1)) Then
-                                Vertix2Collection = True
-                                Vertix1Collection = True
+                                Vertex2OnBreakline = True
+                                Vertex1OnBreakline = True
                             Else
-                                Vertix2Collection = False
-                                Vertix1Collection = False
+                                Vertex2OnBreakline = False
+                                Vertex1OnBreakline = False
                             End If
                         End If
                     End If
-                    If Vertix1Collection = True And Vertix2Collection = True Then
+                    If Vertex1OnBreakline = True And Vertex2OnBreakline = True Then
                         result = True
                         ' Leaves all three loops at the first matching segment.
                         GoTo Konec

@@ -23,12 +23,12 @@ Public Class Master
         'Select surface
         Dim Surf As ObjectId = ALVAVEX_SelectSurface()
 
-        'Select number of itarations
-        Dim Itirations As Integer = ALVAVEX_GetUserInputInteger("Max number of itarations: ", 10)
+        'Select number of iterations
+        Dim Iterations As Integer = ALVAVEX_GetUserInputInteger("Max number of itarations: ", 10)
 
         Try
             ' With zero or fewer iterations the loop never runs and no message is written.
-            For i = 0 To Itirations - 1
+            For i = 0 To Iterations - 1
 
                 'Get the edges of the triangulation which are to be flipped
                 Dim colTinSurfaceEdge As IEnumerable(Of TinSurfaceEdge) = ALVAVEX_BatchProcessSurfaceTrim(Surf)
@@ -37,7 +37,7 @@ Public Class Master
 
                 ' This warns only when the final pass still found edges, so more iterations may be
                 ' needed.
-                If i = Itirations - 1 And colTinSurfaceEdge.Count > 0 Then Ed.WriteMessage(vbNewLine & "There are still invalid triangles left after " & Itirations & " number of itirations")
+                If i = Iterations - 1 And colTinSurfaceEdge.Count > 0 Then Ed.WriteMessage(vbNewLine & "There are still invalid triangles left after " & Iterations & " number of itirations")
 
             Next
 
@@ -59,8 +59,7 @@ Public Class Master
         ' The command ends when no polylines were selected.
         If IsNothing(PlineIds) Then Exit Sub
 
-        ' Count is the last index, not the number of items, because the loop below includes it.
-        Dim Count As Integer = PlineIds.Count - 1
+        Dim LastIndex As Integer = PlineIds.Count - 1
 
         Dim pm As New ProgressMeter
 
@@ -69,10 +68,10 @@ Public Class Master
 
         'set the limit
         'make sure this value does not equal 0
-        pm.SetLimit(Count)
+        pm.SetLimit(LastIndex)
 
         'Loop Through All the Polylines Creating Alignments and Profiles
-        For i As Integer = 0 To Count
+        For i As Integer = 0 To LastIndex
 
             AlmFromPline(PlineIds.Item(i))
 
@@ -151,11 +150,10 @@ Public Class Master
 
             Try
                 'define the xrecord data object and the dictionary which contains the xrecord object
-                Dim Xr As New Xrecord()
                 Dim Dict As DBDictionary = Tm.GetObject(Pl3D.ExtensionDictionary, OpenMode.ForRead, False)
                 ' If the extension dictionary has no MXGENIO1 entry, GetAt throws an AutoCAD
                 ' exception, and the catch reports the polyline as not imported.
-                Xr = Tm.GetObject(Dict.GetAt("MXGENIO1"), OpenMode.ForRead, False)
+                Dim Xr As Xrecord = Tm.GetObject(Dict.GetAt("MXGENIO1"), OpenMode.ForRead, False)
 
                 'Split data in array of strings so it is easy to process
                 Dim sString() As String = Split(Xr.Data.ToString, ")")

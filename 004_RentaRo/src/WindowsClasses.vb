@@ -9,9 +9,7 @@ Public Class WindowsClasses
 
         'Get user name
         Dim ci As WindowsIdentity = WindowsIdentity.GetCurrent()
-        Dim strUserNA As String = ci.Name.Substring(ci.Name.IndexOf("\") + 1)
-
-        Return strUserNA
+        Return ci.Name.Substring(ci.Name.IndexOf("\") + 1)
     End Function
     '###################################################################################################
     '#### Get current date and time
@@ -19,33 +17,24 @@ Public Class WindowsClasses
     Public Shared Function GetCurrentDateAndTime() As Date
 
         ' Local machine time, not UTC.
-        Dim dcurrentDateTime As Date = DateTime.Now
-
-        Return dcurrentDateTime
+        Return DateTime.Now
     End Function
     '###################################################################################################
     '#### Get userprincipal from user
     '###################################################################################################
     Public Shared Function GetUserPrincipal() As UserPrincipal
 
-        'Get UserPrincipal from user
-        Dim up1 As UserPrincipal = UserPrincipal.Current
-
         ' Returns the directory's principal for the account running the process.
-        Return up1
+        Return UserPrincipal.Current
     End Function
     '###################################################################################################
     '#### ProjectVersion
     '###################################################################################################
     Public Shared Function VersionNumber() As String
 
-        Dim Version As Version
-        Dim Str As String
-
-        Version = Assembly.GetExecutingAssembly.GetName.Version
+        Dim Version As Version = Assembly.GetExecutingAssembly.GetName.Version
         ' Major, Minor and Build, so version 1.2.3 gives "1.2.3".
-        Str = Version.Major.ToString + "." + Version.Minor.ToString + "." + Version.Build.ToString
-        Return Str
+        Return Version.Major.ToString + "." + Version.Minor.ToString + "." + Version.Build.ToString
 
     End Function
 End Class
