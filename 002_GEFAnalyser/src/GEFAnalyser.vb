@@ -33,7 +33,7 @@ Public Class GEFAnalyser
     ''' GEFWaarden, the coordinates and the void values, so a file without #XYID or #ZID has
     ''' coordinates 0, which the import form asks for.
     ''' </summary>
-    Public Shared GEFFiles() As String, GEFFolder As String, ColorLokaleWrijving As Drawing.Color, ColorWrijvingsgetal As Drawing.Color, ColorText As Drawing.Color, g_alignArr() As Object, ColorPuntDruk As Drawing.Color, AnalyseTabel As System.Data.DataTable, DrawGrid As Boolean, GEFWaarden As System.Data.DataTable, H_PuntDruk As String, Laagdikte As Double, H_FS As String, H_Grondsoort As String, Controlediepte As Object, H_Index As String, H_LokaleWrijving As String, H_SondeerLengte As String, LP As String, XCoord As Double, YCoord As Double, ZCoord As Double, LfScale As Double, QcSCale As Double, teksthoogte As Double, tekenQC As Boolean, tekenLF As Boolean, QCLayer As String, LFLayer As String, TextLayer As String, Aantalkolommen As Short, ColumnVoid() As Double, FsScale As Double, tekenFS As Boolean, FSLayer As String
+    Public Shared GEFFiles() As String, GEFFolder As String, ColorLokaleWrijving As Drawing.Color, ColorWrijvingsgetal As Drawing.Color, ColorText As Drawing.Color, g_alignArr() As Object, ColorPuntDruk As Drawing.Color, AnalyseTabel As System.Data.DataTable, DrawGrid As Boolean, GEFWaarden As System.Data.DataTable, H_PuntDruk As String, Laagdikte As Double, H_FS As String, H_Grondsoort As String, Controlediepte As Object, H_Index As String, H_LokaleWrijving As String, H_SondeerLengte As String, LP As String, XCoord As Double, YCoord As Double, ZCoord As Double, LfScale As Double, QcScale As Double, teksthoogte As Double, tekenQC As Boolean, tekenLF As Boolean, QCLayer As String, LFLayer As String, TextLayer As String, Aantalkolommen As Short, ColumnVoid() As Double, FsScale As Double, tekenFS As Boolean, FSLayer As String
     'Declare commandmethods 
     <CommandMethod("GEFAnalyser")> Public Sub GefAnalyser()
         If GetCivilObjects.Civil3DObtained = True Then
@@ -99,14 +99,14 @@ Public Class ImportGEF
             'definitionOnly -> Only the header of the GEF file should be checked
             'http://www.gef.nl/Formaat_Def/SST-GEF_versie-4.01_2006-05-02.pdf
 
-            'Step 1: Create dataset
+            'Create dataset
             Dim dataset As New DataSet()
             Dim lineCounter As Integer = 0 'Count the lines in the .gef file
             Dim FirstScan As Integer, LastScan As Integer
             Dim ColumnsDefined As Boolean
 
 
-            'Step 2a: Reset all variables
+            'Reset all variables
             H_Grondsoort = "Grondsoort"
             H_Index = "Index"
             H_LokaleWrijving = "LokaleWrijving"
@@ -118,7 +118,7 @@ Public Class ImportGEF
             ZCoord = 0
             ColumnVoid = {-9999, -9999, -9999, -9999, -9999, -9999, -9999, -9999}
 
-            'Step 2c: Create data table for GEF file
+            'Create data table for GEF file
             GEFWaarden = New System.Data.DataTable
             'Create column
             Dim SLColumn = New DataColumn(H_SondeerLengte)
@@ -143,7 +143,7 @@ Public Class ImportGEF
             GEFWaarden.Columns.Add(FSColumn)
 
 
-            'Step 3: Read file for headers and data
+            'Read file for headers and data
             Using CurrentStreamReader As New IO.StreamReader(GEFFolder & "\" & CurrentFile) 'Read GEF file
             While CurrentStreamReader.EndOfStream <> True
                 Dim GEFSourceString As String = CurrentStreamReader.ReadLine
@@ -335,7 +335,7 @@ Public Class ImportGEF
                 Laagdikte = CDbl(GEFWaarden.Rows(2)(0) - GEFWaarden.Rows(1)(0))
             End If
 
-            'Step 11: Add datatable with GEF values to dataset
+            'Add datatable with GEF values to dataset
             dataset.Tables.Add(GEFWaarden)
             Return True
 

@@ -41,11 +41,6 @@ Public Class MateriaalToekenning
             End While
             End Using
 
-            'Controle inhoud AT
-            For Each ATR As DataRow In AnalyseTabel.Rows
-
-            Next
-
             Return True
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -57,20 +52,17 @@ Public Class MateriaalToekenning
     Public Shared Function FillSWTable() As Boolean
         Try
             'GEF-tabel aanvullen
-            Dim HulpTable As New DataColumn(GEFAnalyser.H_Grondsoort)
-            HulpTable.DataType = System.Type.GetType("System.String")
+            Dim GrondsoortColumn As New DataColumn(GEFAnalyser.H_Grondsoort)
+            GrondsoortColumn.DataType = System.Type.GetType("System.String")
             ' Add throws when the column already exists, so a repeated call reuses the column.
             ' Labels from an earlier run are not cleared, and rows that match no zone this time
             ' keep them.
             Try
-                GEFWaarden.Columns.Add(HulpTable)
+                GEFWaarden.Columns.Add(GrondsoortColumn)
             Catch ex As Exception
 
             End Try
 
-            For Each GWRij As DataRow In GEFWaarden.Rows
-
-            Next
             For i As Integer = 0 To GEFWaarden.Rows.Count - 1
                 Dim GWRij As DataRow = GEFWaarden.Rows(i)
                 Dim ind As Integer = 0
@@ -183,9 +175,6 @@ Public Class MateriaalToekenning
                         End While
                     End If
                 End If
-            Next
-            For Each GWRij As DataRow In GEFWaarden.Rows
-
             Next
             Return True
         Catch ex As Exception

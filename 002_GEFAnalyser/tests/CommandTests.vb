@@ -16,7 +16,7 @@ Public Class CommandTests
             Assert.Equal({"As/PV"}, frm.CBO_As_Lengteprofiel.Items.Cast(Of String))
             Assert.False(frm.BTN_Importeer.Enabled)
             Assert.Equal(0.1, Controlediepte)
-            Assert.Equal({5.0, 1.0, 100.0, 1.0}, {LfScale, QcSCale, FsScale, teksthoogte})
+            Assert.Equal({5.0, 1.0, 100.0, 1.0}, {LfScale, QcScale, FsScale, teksthoogte})
             Assert.Equal({"0", "0", "0", "0"}, {QCLayer, LFLayer, FSLayer, TextLayer})
         End Using
     End Sub
@@ -112,7 +112,7 @@ Public Class CommandTests
         Dim qc As Polyline = lines.Single(Function(l) l.Layer = "Grond")
         Assert.Equal("RGB 255,0,0", qc.Color.ToString())
         Assert.Equal({New Point2d(100, 522), New Point2d(100, 521), New Point2d(120, 520)}, Enumerable.Range(0, 3).Select(Function(i) qc.GetPoint2dAt(i)))
-        ' qc scale: ticks every 4 * QcSCale up to 24, offset to the right at 108, 116, 124, labelled
+        ' qc scale: ticks every 4 * QcScale up to 24, offset to the right at 108, 116, 124, labelled
         ' with the qc value up to 12; the LF and FS scales label their first tick 4 too.
         Assert.Equal({"0", "4", "8", "12"}, texts.Where(Function(t) t.Position.Y = 523.5).Select(Function(t) t.TextString))
         Assert.Equal({"0", "4"}, texts.Where(Function(t) t.Position.Y = 527.5).Select(Function(t) t.TextString))
