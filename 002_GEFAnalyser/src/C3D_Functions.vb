@@ -259,10 +259,10 @@ Public Class C3D_Functions
     ''' Places a COGO point at each soil layer boundary found in column 4 of GEFWaarden. The point
     ''' sits at (XCoord, YCoord), at ZCoord minus the depth in column 0, and gets the layer name as
     ''' raw description. A new name counts as a boundary only when the following rows confirm it;
-    ''' see ControleDieptelaagdikte. With pp True, each placed point is also drawn on the profile
-    ''' view named in LP.
+    ''' see ControleDieptelaagdikte. With puntProjectie True, each placed point is also drawn on the
+    ''' profile view named in LP.
     ''' </summary>
-    Public Shared Function CreateC3DPoints(pp As Boolean) As Boolean
+    Public Shared Function CreateC3DPoints(puntProjectie As Boolean) As Boolean
         Try
             ' Look-ahead window in rows: a new layer name must hold for this many following rows.
             ' E.g. Controlediepte 1.0 and Laagdikte 0.2 give Ceiling(5.0) = 5 rows, while 0.5 and
@@ -321,7 +321,7 @@ Public Class C3D_Functions
                         acadDocLock.Dispose()
                         ' The projection takes its own lock and transaction and reads the point
                         ' through pointCogo.
-                        If pp Then
+                        If puntProjectie Then
                             ProjectC3DPointsOnProfileView(pointCogo)
                         End If
                     End If
@@ -374,7 +374,7 @@ Public Class C3D_Functions
                                 CivilDoc.PointGroups.UpdateAllPointGroups()
                             End Using
                             acadDocLock.Dispose()
-                            If pp Then
+                            If puntProjectie Then
                                 ProjectC3DPointsOnProfileView(pointCogo)
                             End If
                         End If
@@ -416,11 +416,10 @@ Public Class C3D_Functions
     ''' text. Nothing is drawn when the point lies below the view's lowest elevation.
     ''' </summary>
     Public Shared Function ProjectC3DPointsOnProfileView(oPoint As Autodesk.Civil.DatabaseServices.CogoPoint) As Boolean
-        Dim LP(2) As String
+        Dim LPDelen() As String
         Try
-            ' The local LP hides the shared GEFAnalyser.LP, so the source is written in full. A
-            ' value without "/" has no LP(1), so the profile view search throws.
-            LP = GEFAnalyser.LP.Split("/")
+            ' A value without "/" has no LPDelen(1), so the profile view search throws.
+            LPDelen = GEFAnalyser.LP.Split("/")
             Using acadDocLock As DocumentLock = AcadDoc.LockDocument()
             Using m_tr As Autodesk.AutoCAD.DatabaseServices.Transaction = m_tm.StartTransaction
                 Dim acadObjAlignment As Autodesk.Civil.DatabaseServices.Alignment = Nothing
@@ -430,12 +429,12 @@ Public Class C3D_Functions
                 ' When no name matches, the variables are left Nothing, and the use below throws.
                 For Each alignmentID In CivilDoc.GetAlignmentIds    ' alle alignments af.
                     acadObjAlignment = alignmentID.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                    If acadObjAlignment.Name = LP(0).ToString Then ' Alignment gevonden; haal Profiles op
+                    If acadObjAlignment.Name = LPDelen(0).ToString Then ' Alignment gevonden; haal Profiles op
                         Dim profileViews As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = acadObjAlignment.GetProfileViewIds
                         Dim profileViewID As ObjectId
                         For Each profileViewID In profileViews
                             acadObjProfileView = profileViewID.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                            If acadObjProfileView.Name = LP(1).ToString Then
+                            If acadObjProfileView.Name = LPDelen(1).ToString Then
                                 Exit For
                             End If
                             acadObjProfileView = Nothing
@@ -444,20 +443,19 @@ Public Class C3D_Functions
                     End If
                     acadObjAlignment = Nothing
                 Next
-                Dim X As Double
-                Dim Z As Double
+                Dim offset As Double
+                Dim station As Double
                 Dim projX As Double
                 Dim projY As Double
-                ' StationOffset writes the station into Z and the offset into X; only the station
-                ' is used below.
-                acadObjAlignment.StationOffset(oPoint.Easting, oPoint.Northing, Z, X)
+                ' Only the station is used below.
+                acadObjAlignment.StationOffset(oPoint.Easting, oPoint.Northing, station, offset)
                 ' A point below the view's lowest elevation has no place in the graph. Exiting
                 ' inside the Using ends the transaction uncommitted and then releases the lock.
                 If acadObjProfileView.ElevationMin > oPoint.Elevation Then
                     MsgBox("Het lengteprofiel heeft een bereik dat kleiner is dan dan de sondeerdiepte. De puntprojectie kan niet uitgevoerd worden.")
                     Exit Function
                 End If
-                acadObjProfileView.FindXYAtStationAndElevation(Z, oPoint.Elevation, projX, projY)
+                acadObjProfileView.FindXYAtStationAndElevation(station, oPoint.Elevation, projX, projY)
                 Dim acadDB As Autodesk.AutoCAD.DatabaseServices.Database = AcadDoc.Database
                 Dim acadBT As Autodesk.AutoCAD.DatabaseServices.BlockTable = m_tr.GetObject(acadDB.BlockTableId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                 Dim acadBTR As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = m_tr.GetObject(acadBT(Autodesk.AutoCAD.DatabaseServices.BlockTableRecord.ModelSpace), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
@@ -504,7 +502,7 @@ Public Class C3D_Functions
     ''' drawn once per drawing.
     ''' </summary>
     Public Shared Function TekenGrafieken(Geffile As String) As Boolean
-        Dim TekenLaag As Autodesk.AutoCAD.Colors.Color
+        Dim TekenKleur As Autodesk.AutoCAD.Colors.Color
 
         ' Bepaal coordinaten voor lokatie op basis van de sondering
 
@@ -516,18 +514,18 @@ Public Class C3D_Functions
         pointW(1) = 0
         pointW(2) = 0
 
-        Dim climb As Double
+        Dim station As Double
         Dim vofs As Double
         Dim acadObjAlignment As Autodesk.Civil.DatabaseServices.Alignment = Nothing
         Dim acadObjProfileView As Autodesk.Civil.DatabaseServices.ProfileView = Nothing
         Dim ix As Integer
         Dim ix2 As Integer
-        Dim maxy As Double
-        Dim maxy3 As Double
-        Dim minY As Double
-        Dim minY2 As Double                                         ' Basis vooor de nullijn van de grafieken
+        Dim maxQc As Double
+        Dim maxFs As Double
+        Dim maxLf As Double
+        Dim qcAsLengte As Double                                    ' Basis vooor de nullijn van de grafieken
         Dim qcVerdeling As Double
-        Dim scaleFs As Double
+        Dim verticalExaggeration As Double
         Dim SondeerTekst As String
 
         Dim proX As Double
@@ -562,23 +560,22 @@ Public Class C3D_Functions
                 AcDbBtrCL.Origin = New Point3d(pointW(0), pointW(1), pointW(2))
                 AcDbBtrCL.Name = Right(Geffile, Len(Geffile) - InStrRev(Geffile, "\"))
                 Dim alignmentID As ObjectId
-                Dim AcadProfile As ObjectId
-                Dim LP(2) As String
-                LP = GEFAnalyser.LP.Split("/")
+                Dim profileViewStyleId As ObjectId
+                Dim LPDelen() As String = GEFAnalyser.LP.Split("/")
                 For Each alignmentID In CivilDoc.GetAlignmentIds    ' alle alignments af.
                     acadObjAlignment = alignmentID.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                    If acadObjAlignment.Name = LP(0).ToString Then ' Alignment gevonden; haal Profiles op
+                    If acadObjAlignment.Name = LPDelen(0).ToString Then ' Alignment gevonden; haal Profiles op
                         Dim profileViews As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = acadObjAlignment.GetProfileViewIds
                         Dim profileViewID As ObjectId
                         For Each profileViewID In profileViews
                             acadObjProfileView = profileViewID.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
-                            If acadObjProfileView.Name = LP(1).ToString Then
-                                AcadProfile = acadObjProfileView.StyleId
-                                Dim zaproView As Autodesk.Civil.DatabaseServices.Styles.ProfileViewStyle = AcadProfile.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                            If acadObjProfileView.Name = LPDelen(1).ToString Then
+                                profileViewStyleId = acadObjProfileView.StyleId
+                                Dim profileViewStyle As Autodesk.Civil.DatabaseServices.Styles.ProfileViewStyle = profileViewStyleId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                 ' Depths are multiplied by the view style's vertical exaggeration
                                 ' so the curves match the profile's vertical scale. If no view
                                 ' name matches, the view is left Nothing and the use below throws.
-                                scaleFs = zaproView.GraphStyle.VerticalExaggeration
+                                verticalExaggeration = profileViewStyle.GraphStyle.VerticalExaggeration
                                 Exit For
                             End If
                             acadObjProfileView = Nothing
@@ -587,10 +584,10 @@ Public Class C3D_Functions
                     End If
                     acadObjAlignment = Nothing
                 Next
-                ' climb receives the station. The ground level ZCoord at that station gives proX
-                ' and proY, the origin of all curves and scales.
-                acadObjAlignment.StationOffset(XCoord, YCoord, climb, vofs)
-                acadObjProfileView.FindXYAtStationAndElevation(climb, ZCoord, proX, proY)
+                ' The ground level ZCoord at the station gives proX and proY, the origin of all
+                ' curves and scales.
+                acadObjAlignment.StationOffset(XCoord, YCoord, station, vofs)
+                acadObjProfileView.FindXYAtStationAndElevation(station, ZCoord, proX, proY)
                 Dim grafiekW As Double() = {proX, proY, 0}
 
                 ' Upper bound of the interleaved x,y arrays: one pair for the start point plus one
@@ -600,9 +597,9 @@ Public Class C3D_Functions
                 Dim valLe(Aantalpts) As Double
                 Dim valGr(Aantalpts) As Double
                 Dim valLf(Aantalpts) As Double
-                maxy3 = 1
+                maxFs = 1
 
-                Dim PLw, PLwf, PLw2f As Autodesk.AutoCAD.DatabaseServices.Polyline
+                Dim LFPolyline, QCPolyline, FSPolyline As Autodesk.AutoCAD.DatabaseServices.Polyline
                 Dim PtC As Autodesk.AutoCAD.Geometry.Point2dCollection
                 Dim PtF As Autodesk.AutoCAD.Geometry.Point2dCollection
                 Dim PtL As Autodesk.AutoCAD.Geometry.Point2dCollection
@@ -610,12 +607,12 @@ Public Class C3D_Functions
                 PtF = New Autodesk.AutoCAD.Geometry.Point2dCollection
                 PtL = New Autodesk.AutoCAD.Geometry.Point2dCollection
 
-                PLw = New Autodesk.AutoCAD.DatabaseServices.Polyline
-                PLw.SetDatabaseDefaults()
-                PLwf = New Autodesk.AutoCAD.DatabaseServices.Polyline
-                PLwf.SetDatabaseDefaults()
-                PLw2f = New Autodesk.AutoCAD.DatabaseServices.Polyline
-                PLw2f.SetDatabaseDefaults()
+                LFPolyline = New Autodesk.AutoCAD.DatabaseServices.Polyline
+                LFPolyline.SetDatabaseDefaults()
+                QCPolyline = New Autodesk.AutoCAD.DatabaseServices.Polyline
+                QCPolyline.SetDatabaseDefaults()
+                FSPolyline = New Autodesk.AutoCAD.DatabaseServices.Polyline
+                FSPolyline.SetDatabaseDefaults()
                 ' Teken de LE-grafiek  
                 ' Eerst de lijntjes, omdat ze stroken met waarden blanco zijn. (geen waarheden opgeleverd.
                 If GEFAnalyser.Aantalkolommen > 2 Then
@@ -643,9 +640,9 @@ Public Class C3D_Functions
                                 valGr(ix2) = valGr(ix2 - 2)
                                 valLf(ix2) = valLf(ix2 - 2)
                                 If Not IsDBNull(row.Item(0)) Then
-                                    valLe(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                    valGr(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                    valLf(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
+                                    valLe(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                    valGr(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                    valLf(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
 
                                 Else
                                     valLe(ix2 + 1) = valLe(ix2 - 1)
@@ -665,9 +662,9 @@ Public Class C3D_Functions
                                     valGr(ix2) = valGr(ix2 - 2)
                                     valLf(ix2) = valLf(ix2 - 2)
                                     If row.Item(0) <> GEFAnalyser.ColumnVoid(0) Then
-                                        valLe(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                        valGr(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                        valLf(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
+                                        valLe(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                        valGr(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                        valLf(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
 
                                     Else
                                         valLe(ix2 + 1) = valLe(ix2 - 1)
@@ -682,25 +679,25 @@ Public Class C3D_Functions
                                 Else
 
                                     ' x is the origin plus the scaled value; y is the origin minus
-                                    ' the depth times the exaggeration. E.g. qc 12 with QcSCale
-                                    ' 0.5 lies 6 units right, and depth 3 with scaleFs 2 lies 6
-                                    ' units down.
-                                    valLe(ix2) = grafiekW(0) + (GEFAnalyser.QcSCale * row.Item(1))
-                                    valLe(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                    If maxy < row.Item(1) Then maxy = row.Item(1)
+                                    ' the depth times the exaggeration. E.g. qc 12 with QcScale
+                                    ' 0.5 lies 6 units right, and depth 3 with verticalExaggeration
+                                    ' 2 lies 6 units down.
+                                    valLe(ix2) = grafiekW(0) + (GEFAnalyser.QcScale * row.Item(1))
+                                    valLe(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                    If maxQc < row.Item(1) Then maxQc = row.Item(1)
 
                                     valGr(ix2) = grafiekW(0) + (GEFAnalyser.FsScale * row.Item(3))
-                                    valGr(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                    ' maxy3 starts at 1, so the FS scale always gets at least one
+                                    valGr(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                    ' maxFs starts at 1, so the FS scale always gets at least one
                                     ' interval.
-                                    If maxy3 < row.Item(3) Then maxy3 = row.Item(3)
+                                    If maxFs < row.Item(3) Then maxFs = row.Item(3)
 
 
                                     valLf(ix2) = grafiekW(0) + (GEFAnalyser.LfScale * row.Item(2))
-                                    valLf(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                                    ' Despite its name, minY keeps the largest column 2 value,
-                                    ' which sizes the LF scale.
-                                    If minY < row.Item(2) Then minY = row.Item(2)
+                                    valLf(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                                    ' maxLf keeps the largest column 2 value, which sizes the LF
+                                    ' scale.
+                                    If maxLf < row.Item(2) Then maxLf = row.Item(2)
 
 
                                 End If
@@ -715,7 +712,7 @@ Public Class C3D_Functions
                         MsgBox(ex.Message)
                     End Try
 
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 19)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 19)
                     ' The title sits 20 units left of and 13 above the curve origin.
                     grafiekW(0) -= 20
                     grafiekW(1) += 13
@@ -729,31 +726,31 @@ Public Class C3D_Functions
                     AcDbBtrCL.AppendEntity(objTitle)
 
                     If GEFAnalyser.tekenLF Then
-                        TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
+                        TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
                         For ix = 0 To PtL.Count() - 1
-                            PLw.AddVertexAt(ix, PtL.Item(ix), 0, 0, 0)
+                            LFPolyline.AddVertexAt(ix, PtL.Item(ix), 0, 0, 0)
                         Next
-                        PLw.Color = TekenLaag
-                        PLw.Layer = LFLayer
-                        AcDbBtrCL.AppendEntity(PLw)
+                        LFPolyline.Color = TekenKleur
+                        LFPolyline.Layer = LFLayer
+                        AcDbBtrCL.AppendEntity(LFPolyline)
                     End If
                     If GEFAnalyser.tekenQC Then
-                        TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
+                        TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
                         For ix = 0 To PtC.Count() - 1
-                            PLwf.AddVertexAt(ix, PtC.Item(ix), 0, 0, 0)
+                            QCPolyline.AddVertexAt(ix, PtC.Item(ix), 0, 0, 0)
                         Next
-                        PLwf.Color = TekenLaag
-                        PLwf.Layer = QCLayer
-                        AcDbBtrCL.AppendEntity(PLwf)
+                        QCPolyline.Color = TekenKleur
+                        QCPolyline.Layer = QCLayer
+                        AcDbBtrCL.AppendEntity(QCPolyline)
                     End If
                     If GEFAnalyser.tekenFS Then
-                        TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
+                        TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
                         For ix = 0 To PtF.Count() - 1
-                            PLw2f.AddVertexAt(ix, PtF.Item(ix), 0, 0, 0)
+                            FSPolyline.AddVertexAt(ix, PtF.Item(ix), 0, 0, 0)
                         Next
-                        PLw2f.Color = TekenLaag
-                        PLw2f.Layer = FSLayer
-                        AcDbBtrCL.AppendEntity(PLw2f)
+                        FSPolyline.Color = TekenKleur
+                        FSPolyline.Layer = FSLayer
+                        AcDbBtrCL.AppendEntity(FSPolyline)
                     End If
                 Else
                     valLe(0) = grafiekW(0)
@@ -767,16 +764,16 @@ Public Class C3D_Functions
                             valLe(ix2) = valLe(ix2 - 2)
                             valLe(ix2 + 1) = valLe(ix2 - 1)
                         Else
-                            valLe(ix2) = grafiekW(0) + (QcSCale * row.Item(1))
-                            valLe(ix2 + 1) = (grafiekW(1) - (scaleFs * row.Item(0)))
-                            If maxy < row.Item(1) Then maxy = row.Item(1)
+                            valLe(ix2) = grafiekW(0) + (QcScale * row.Item(1))
+                            valLe(ix2 + 1) = (grafiekW(1) - (verticalExaggeration * row.Item(0)))
+                            If maxQc < row.Item(1) Then maxQc = row.Item(1)
                         End If
                         PtC.Add(New Autodesk.AutoCAD.Geometry.Point2d(valLe(ix2), valLe(ix2 + 1)))
                         ix2 += 2
                     Next
 
                     ' Titel bevestigen op de tekening
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 17)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 17)
                     grafiekW(0) -= 20
                     grafiekW(1) += 3
 
@@ -787,96 +784,93 @@ Public Class C3D_Functions
                     AcDbBtrCL.AppendEntity(objTitle)
 
                     If GEFAnalyser.tekenQC Then
-                        TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
+                        TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
                         For ix = 0 To PtC.Count() - 1
-                            PLwf.AddVertexAt(ix, PtC.Item(ix), 0, 0, 0)
+                            QCPolyline.AddVertexAt(ix, PtC.Item(ix), 0, 0, 0)
                         Next
-                        PLwf.Color = TekenLaag
-                        PLwf.Layer = QCLayer
-                        AcDbBtrCL.AppendEntity(PLwf)
+                        QCPolyline.Color = TekenKleur
+                        QCPolyline.Layer = QCLayer
+                        AcDbBtrCL.AppendEntity(QCPolyline)
                     End If
 
                 End If
                 ' Tekenen als equidistante polylijnen, kan met de VB.NET code om te kunnen komen tot het schalen naar getallen. 09 apr 2013
                 If GEFAnalyser.tekenQC Then
-                    Dim VerturnedSonderingHor As New Autodesk.AutoCAD.DatabaseServices.Polyline
-                    VerturnedSonderingHor.SetDatabaseDefaults()
-                    Dim VerturnedSondeering0 As New Autodesk.AutoCAD.DatabaseServices.Polyline
-                    VerturnedSondeering0.SetDatabaseDefaults()
+                    Dim QCLinePlEq As New Autodesk.AutoCAD.DatabaseServices.Polyline
+                    QCLinePlEq.SetDatabaseDefaults()
+                    Dim QCLinePlh As New Autodesk.AutoCAD.DatabaseServices.Polyline
+                    QCLinePlh.SetDatabaseDefaults()
                     Dim Sondeerpunt(2) As Double
-                    ' Number of qc scale labels is Ceiling(maxy / 4) + 1, one for every 4 units of
-                    ' value. E.g. maxy 13.2 gives 5 labels covering 0 to 16. With maxy 0, only the
+                    ' Number of qc scale labels is Ceiling(maxQc / 4) + 1, one for every 4 units of
+                    ' value. E.g. maxQc 13.2 gives 5 labels covering 0 to 16. With maxQc 0, only the
                     ' label 0 and a zero-length axis remain.
-                    Dim Divider3 As Double = Math.Ceiling(maxy / 4) + 1
-                    qcVerdeling = Divider3
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
+                    qcVerdeling = Math.Ceiling(maxQc / 4) + 1
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
                     ' The scale rows stack above the ground line: the qc axis at +1, LF at +5 and
                     ' FS at +9. Ticks run 0.25 to either side and labels sit 0.5 above. Legends
                     ' are placed 20 to the left at the same heights.
-                    VerturnedSondeering0.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 1), 0, 0, 0)
-                    VerturnedSondeering0.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (GEFAnalyser.QcSCale * (Divider3 - 1) * 4), proY + 1), 0, 0, 0)
-                    ' minY2 keeps the qc axis length for the grid's horizontal zero line; it stays
+                    QCLinePlh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 1), 0, 0, 0)
+                    QCLinePlh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (GEFAnalyser.QcScale * (qcVerdeling - 1) * 4), proY + 1), 0, 0, 0)
+                    ' qcAsLengte keeps the qc axis length for the grid's horizontal zero line; it stays
                     ' 0 when tekenQC is off.
-                    minY2 = GEFAnalyser.QcSCale * (Divider3 - 1) * 4
-                    VerturnedSondeering0.Color = TekenLaag
-                    AcDbBtrCL.AppendEntity(VerturnedSondeering0)
+                    qcAsLengte = GEFAnalyser.QcScale * (qcVerdeling - 1) * 4
+                    QCLinePlh.Color = TekenKleur
+                    AcDbBtrCL.AppendEntity(QCLinePlh)
                     ' Schalen
-                    VerturnedSonderingHor.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 0.75), 0, 0, 0)
-                    VerturnedSonderingHor.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 1.25), 0, 0, 0)
-                    VerturnedSonderingHor.Color = TekenLaag
-                    AcDbBtrCL.AppendEntity(VerturnedSonderingHor)
+                    QCLinePlEq.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 0.75), 0, 0, 0)
+                    QCLinePlEq.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 1.25), 0, 0, 0)
+                    QCLinePlEq.Color = TekenKleur
+                    AcDbBtrCL.AppendEntity(QCLinePlEq)
                     Dim coll3 As DBObjectCollection
-                    coll3 = New DBObjectCollection
-                    For ix = 1 To (Divider3 - 1)
-                        ' Each tick is a copy of the first tick offset by ix * QcSCale * 4,
+                    For ix = 1 To (qcVerdeling - 1)
+                        ' Each tick is a copy of the first tick offset by ix * QcScale * 4,
                         ' matching the label positions below.
-                        coll3 = VerturnedSonderingHor.GetOffsetCurves(ix * GEFAnalyser.QcSCale * 4)
+                        coll3 = QCLinePlEq.GetOffsetCurves(ix * GEFAnalyser.QcScale * 4)
                         For Each ent As Autodesk.AutoCAD.DatabaseServices.Entity In coll3
                             AcDbBtrCL.AppendEntity(ent)
                         Next
 
                     Next
-                    For ix = 0 To Math.Ceiling(Divider3 - 1)
+                    For ix = 0 To Math.Ceiling(qcVerdeling - 1)
                         Dim SondeerTekstB As New Autodesk.AutoCAD.DatabaseServices.DBText
-                        Sondeerpunt(0) = proX + ((GEFAnalyser.QcSCale * 4) * ix)
+                        Sondeerpunt(0) = proX + ((GEFAnalyser.QcScale * 4) * ix)
                         Sondeerpunt(1) = proY + 1.5
                         Sondeerpunt(2) = 0
-                        ' Labels show the qc value of each tick, 4 * ix, whatever QcSCale is.
+                        ' Labels show the qc value of each tick, 4 * ix, whatever QcScale is.
                         SondeerTekst = 4 * ix
                         SondeerTekstB.TextString = SondeerTekst
                         SondeerTekstB.Position = New Point3d(Sondeerpunt(0), Sondeerpunt(1), Sondeerpunt(2))
                         SondeerTekstB.Height = 1.0
-                        SondeerTekstB.Color = TekenLaag
+                        SondeerTekstB.Color = TekenKleur
                         AcDbBtrCL.AppendEntity(SondeerTekstB)
                     Next
                 End If
                 If GEFAnalyser.tekenLF Then
-                    Dim LFLInePlEq As New Autodesk.AutoCAD.DatabaseServices.Polyline
-                    LFLInePlEq.SetDatabaseDefaults()
+                    Dim LFLinePlEq As New Autodesk.AutoCAD.DatabaseServices.Polyline
+                    LFLinePlEq.SetDatabaseDefaults()
                     Dim LFLineplh As New Autodesk.AutoCAD.DatabaseServices.Polyline
                     Dim LFPunt(2) As Double
-                    ' The LF scale uses the same scheme as qc, sized from minY and spaced with
+                    ' The LF scale uses the same scheme as qc, sized from maxLf and spaced with
                     ' LfScale.
-                    Dim Divider2 As Double = Math.Ceiling(minY / 4) + 1
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
+                    Dim lfVerdeling As Double = Math.Ceiling(maxLf / 4) + 1
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
                     LFLineplh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 5), 0, 0, 0)
-                    LFLineplh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (GEFAnalyser.LfScale * (Divider2 - 1) * 4), proY + 5), 0, 0, 0)
-                    LFLineplh.Color = TekenLaag
+                    LFLineplh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (GEFAnalyser.LfScale * (lfVerdeling - 1) * 4), proY + 5), 0, 0, 0)
+                    LFLineplh.Color = TekenKleur
                     AcDbBtrCL.AppendEntity(LFLineplh)
-                    LFLInePlEq.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 4.75), 0, 0, 0)
-                    LFLInePlEq.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 5.25), 0, 0, 0)
-                    LFLInePlEq.Color = TekenLaag
-                    AcDbBtrCL.AppendEntity(LFLInePlEq)
+                    LFLinePlEq.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 4.75), 0, 0, 0)
+                    LFLinePlEq.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 5.25), 0, 0, 0)
+                    LFLinePlEq.Color = TekenKleur
+                    AcDbBtrCL.AppendEntity(LFLinePlEq)
                     Dim coll2 As DBObjectCollection
-                    coll2 = New DBObjectCollection
-                    For ix = 1 To (Divider2 - 1)
-                        coll2 = LFLInePlEq.GetOffsetCurves(ix * GEFAnalyser.LfScale * 4)
+                    For ix = 1 To (lfVerdeling - 1)
+                        coll2 = LFLinePlEq.GetOffsetCurves(ix * GEFAnalyser.LfScale * 4)
                         For Each ent2 As Autodesk.AutoCAD.DatabaseServices.Entity In coll2
                             AcDbBtrCL.AppendEntity(ent2)
                         Next
 
                     Next
-                    For ix = 0 To Math.Ceiling(Divider2 - 1)
+                    For ix = 0 To Math.Ceiling(lfVerdeling - 1)
                         Dim SondeerTekstLF As New Autodesk.AutoCAD.DatabaseServices.DBText
                         LFPunt(0) = proX + ((GEFAnalyser.LfScale * 4) * ix)
                         LFPunt(1) = proY + 5.5
@@ -886,37 +880,36 @@ Public Class C3D_Functions
                         SondeerTekstLF.TextString = SondeerTekst
                         SondeerTekstLF.Position = New Point3d(LFPunt(0), LFPunt(1), LFPunt(2))
                         SondeerTekstLF.Height = 1.0
-                        SondeerTekstLF.Color = TekenLaag
+                        SondeerTekstLF.Color = TekenKleur
                         AcDbBtrCL.AppendEntity(SondeerTekstLF)
                     Next
                 End If
 
                 If GEFAnalyser.tekenFS Then
                     ' Teken de wrijvingsgrafiek
-                    Dim VerturnedSonderingHor0 As New Autodesk.AutoCAD.DatabaseServices.Polyline
-                    VerturnedSonderingHor0.SetDatabaseDefaults()
-                    Dim VerturnedSonderingHorAfstand As New Autodesk.AutoCAD.DatabaseServices.Polyline
-                    VerturnedSonderingHorAfstand.SetDatabaseDefaults()
-                    ' FS spacing uses FsScale / 100. E.g. maxy3 2.5 gives Ceiling(0.625) + 1 = 2
+                    Dim FSLinePlh As New Autodesk.AutoCAD.DatabaseServices.Polyline
+                    FSLinePlh.SetDatabaseDefaults()
+                    Dim FSLinePlEq As New Autodesk.AutoCAD.DatabaseServices.Polyline
+                    FSLinePlEq.SetDatabaseDefaults()
+                    ' FS spacing uses FsScale / 100. E.g. maxFs 2.5 gives Ceiling(0.625) + 1 = 2
                     ' labels. With FsScale 100 the axis is 4 units long, labelled 0 and 4.
-                    Dim aantalhorasfstandlijnen As Double = Math.Ceiling((maxy3 / 4)) + 1
+                    Dim aantalhorasfstandlijnen As Double = Math.Ceiling((maxFs / 4)) + 1
 
                     Dim FSPoint(2) As Double
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
-                    VerturnedSonderingHor0.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 9), 0, 0, 0)
-                    VerturnedSonderingHor0.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (((aantalhorasfstandlijnen - 1) * 4) * GEFAnalyser.FsScale / 100), proY + 9), 0, 0, 0)
-                    VerturnedSonderingHor0.Color = TekenLaag
-                    AcDbBtrCL.AppendEntity(VerturnedSonderingHor0)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
+                    FSLinePlh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 9), 0, 0, 0)
+                    FSLinePlh.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX + (((aantalhorasfstandlijnen - 1) * 4) * GEFAnalyser.FsScale / 100), proY + 9), 0, 0, 0)
+                    FSLinePlh.Color = TekenKleur
+                    AcDbBtrCL.AppendEntity(FSLinePlh)
 
-                    VerturnedSonderingHorAfstand.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 8.75), 0, 0, 0)
-                    VerturnedSonderingHorAfstand.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 9.25), 0, 0, 0)
-                    VerturnedSonderingHorAfstand.Color = TekenLaag
-                    AcDbBtrCL.AppendEntity(VerturnedSonderingHorAfstand)
+                    FSLinePlEq.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 8.75), 0, 0, 0)
+                    FSLinePlEq.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(proX, proY + 9.25), 0, 0, 0)
+                    FSLinePlEq.Color = TekenKleur
+                    AcDbBtrCL.AppendEntity(FSLinePlEq)
 
                     Dim collFS As DBObjectCollection
-                    collFS = New DBObjectCollection
                     For ix = 1 To aantalhorasfstandlijnen - 1
-                        collFS = VerturnedSonderingHorAfstand.GetOffsetCurves(ix * GEFAnalyser.FsScale * 4 / 100)
+                        collFS = FSLinePlEq.GetOffsetCurves(ix * GEFAnalyser.FsScale * 4 / 100)
                         For Each ent3 As Autodesk.AutoCAD.DatabaseServices.Entity In collFS
                             AcDbBtrCL.AppendEntity(ent3)
                         Next
@@ -932,13 +925,13 @@ Public Class C3D_Functions
                         SondeerTekstFS.TextString = SondeerTekst
                         SondeerTekstFS.Position = New Point3d(FSPoint(0), FSPoint(1), FSPoint(2))
                         SondeerTekstFS.Height = 1.0
-                        SondeerTekstFS.Color = TekenLaag
+                        SondeerTekstFS.Color = TekenKleur
                         AcDbBtrCL.AppendEntity(SondeerTekstFS)
                     Next
                 End If
 
                 ' Bevestig assen en sterkershalevertikaaldikker
-                TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
+                TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorPuntDruk.R, ColorPuntDruk.G, ColorPuntDruk.B)
                 Dim positionLegenda(2) As Double
                 positionLegenda(0) = proX - 20
                 positionLegenda(1) = proY + 1
@@ -948,13 +941,13 @@ Public Class C3D_Functions
                 objTitleLeg.TextString = "Conusweerstand (MPA)"
                 objTitleLeg.Position = New Point3d(positionLegenda(0), positionLegenda(1), positionLegenda(2))
                 objTitleLeg.Height = GEFAnalyser.teksthoogte
-                objTitleLeg.Color = TekenLaag
+                objTitleLeg.Color = TekenKleur
                 AcDbBtrCL.AppendEntity(objTitleLeg)
 
                 ' This depends on the table's own column count, not on the Aantalkolommen used for
                 ' the curves.
                 If GEFAnalyser.GEFWaarden.Columns.Count > 2 Then
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorLokaleWrijving.R, ColorLokaleWrijving.G, ColorLokaleWrijving.B)
                     positionLegenda(0) = proX - 20
                     positionLegenda(1) = proY + 5
                     positionLegenda(2) = 0
@@ -963,10 +956,10 @@ Public Class C3D_Functions
                     objTitleLegLF.TextString = "Lokale wrijving (MPA)"
                     objTitleLegLF.Position = New Point3d(positionLegenda(0), positionLegenda(1), positionLegenda(2))
                     objTitleLegLF.Height = GEFAnalyser.teksthoogte
-                    objTitleLegLF.Color = TekenLaag
+                    objTitleLegLF.Color = TekenKleur
                     AcDbBtrCL.AppendEntity(objTitleLegLF)
 
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(GEFAnalyser.ColorWrijvingsgetal.R, ColorWrijvingsgetal.G, ColorWrijvingsgetal.B)
                     positionLegenda(0) = proX - 20
                     positionLegenda(1) = proY + 9
                     positionLegenda(2) = 0
@@ -975,7 +968,7 @@ Public Class C3D_Functions
                     objTitleLegFS.TextString = "Wrijvingsgetal (%)"
                     objTitleLegFS.Position = New Point3d(positionLegenda(0), positionLegenda(1), positionLegenda(2))
                     objTitleLegFS.Height = GEFAnalyser.teksthoogte
-                    objTitleLegFS.Color = TekenLaag
+                    objTitleLegFS.Color = TekenKleur
                     AcDbBtrCL.AppendEntity(objTitleLegFS)
 
                 End If
@@ -993,28 +986,28 @@ Public Class C3D_Functions
 
                     vertikaas(0) = proX
                     vertikaas(1) = proY
-                    vertikaas(2) = proX + Math.Round(maxy)
+                    vertikaas(2) = proX + Math.Round(maxQc)
                     vertikaas(3) = proY
 
-                    TekenLaag = Autodesk.AutoCAD.Colors.Color.FromRgb(102, 102, 102)
+                    TekenKleur = Autodesk.AutoCAD.Colors.Color.FromRgb(102, 102, 102)
 
                     Dim nulLijnHor As New Autodesk.AutoCAD.DatabaseServices.Polyline
                     nulLijnHor.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(vertikaas(0), vertikaas(1)), 0, 0, 0)
-                    nulLijnHor.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(vertikaas(0) + minY2, vertikaas(1)), 0, 0, 0)
-                    nulLijnHor.Color = TekenLaag
+                    nulLijnHor.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(vertikaas(0) + qcAsLengte, vertikaas(1)), 0, 0, 0)
+                    nulLijnHor.Color = TekenKleur
                     AcDbBtrCL.AppendEntity(nulLijnHor)
 
                     Dim nulLijnVert As New Autodesk.AutoCAD.DatabaseServices.Polyline
                     nulLijnVert.AddVertexAt(0, New Autodesk.AutoCAD.Geometry.Point2d(vertikaas(0), vertikaas(1)), 0, 0, 0)
                     nulLijnVert.AddVertexAt(1, New Autodesk.AutoCAD.Geometry.Point2d(vertikaas(0), valLe((Aantalpts) - 2)), 0, 0, 0)
-                    nulLijnVert.Color = TekenLaag
+                    nulLijnVert.Color = TekenKleur
                     AcDbBtrCL.AppendEntity(nulLijnVert)
 
                     Dim coll As DBObjectCollection
                     Dim offsets As Double
 
                     ' Vertical grid lines are spaced every 4 drawing units, independent of
-                    ' QcSCale, so they line up with the qc ticks only when QcSCale is 1. There are
+                    ' QcScale, so they line up with the qc ticks only when QcScale is 1. There are
                     ' none when tekenQC is off, as qcVerdeling is then 0.
                     For ix = 1 To Math.Round(qcVerdeling - 1)
                         Dim offset As Double = -4 * ix

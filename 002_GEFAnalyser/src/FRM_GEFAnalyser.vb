@@ -74,8 +74,8 @@ Public Class FRM_GEFAnalyser
 
         'Laden lengteprofiel
         Dim doc As ACDBAPP.Document = ACDBAPP.Core.Application.DocumentManager.MdiActiveDocument
-        ' Reading the drawing from a form event needs the document locked. The lock is released at
-        ' 804, after the transaction ends.
+        ' Reading the drawing from a form event needs the document locked. The lock is released
+        ' after the transaction ends.
         Dim DocLock As ACDBAPP.DocumentLock = doc.LockDocument()
         Dim civDoc As CivilDocument = ACApp.ActiveDocument
 
@@ -103,7 +103,7 @@ Public Class FRM_GEFAnalyser
         ColorWrijvingsgetal = TXT_COLOR_Wrijvingsgetal.BackColor
         ColorText = TXT_COLOR_Text.BackColor
         LfScale = CDbl(TXT_LokaleWrijving_HSchaal.Text)
-        QcSCale = CDbl(TXT_Pundruk_HSchaal.Text)
+        QcScale = CDbl(TXT_Pundruk_HSchaal.Text)
         FsScale = CDbl(TXT_Wrijvingsgetal_HSchaal.Text)
         teksthoogte = CDbl(TXT_Teksthoogte.Text)
         ' These match the three Tekenen boxes, which are checked above.
@@ -215,7 +215,7 @@ Public Class FRM_GEFAnalyser
     Private Sub BTN_Importeer_Click(sender As Object, e As EventArgs) Handles BTN_Importeer.Click
         ' i and n are Short, so the list must stay below 32768 entries.
         Dim i, n As Short
-        Dim GEFPReader As Boolean
+        Dim PuntProjectie As Boolean
         Dim result As Boolean
         n = 0
         ' The files of an earlier import are dropped, so only what is checked now is imported.
@@ -249,16 +249,16 @@ Public Class FRM_GEFAnalyser
             MaxBestand = GEFFiles.Length - 1
             Me.Cursor = Cursors.WaitCursor
             Try   ' Gooit fouten op
-                Dim point As Boolean
-                Dim test3 As Boolean
+                Dim LocationOnly As Boolean
+                Dim AnalyseTabelGevuld As Boolean
                 Dim DatabaseExist As Boolean
-                point = CHK_LocationOnly.Checked
+                LocationOnly = CHK_LocationOnly.Checked
                 If CHK_Civil3DPoints.Checked Then
 
                     'Aanmaak databank
-                    test3 = MateriaalToekenning.FillAnalyseTabel()
+                    AnalyseTabelGevuld = MateriaalToekenning.FillAnalyseTabel()
                     'pointgroup aanmaken punten
-                    If point Then
+                    If LocationOnly Then
                         C3D_Functions.CreateC3DPointGroupsMaaiveld() ' hier om groups reeds aan te maken
                     Else
                         C3D_Functions.CreateC3DPointGroups() 'hier om groups reeds aan te maken
@@ -269,18 +269,18 @@ Public Class FRM_GEFAnalyser
 
 
                 If Chk_TekenInLengteProfiel.Checked = True Then
-                    ' LP gets the "Alignment/ProfileView" text built at 800. GEFPReader stays
-                    ' False unless both profile options are checked.
+                    ' LP gets the "Alignment/ProfileView" text built in FRM_GEFAnalyser_Load.
+                    ' PuntProjectie stays False unless both profile options are checked.
                     LP = CBO_As_Lengteprofiel.SelectedItem
                     If CHK_Puntprojectie.Checked Then
-                        GEFPReader = True
+                        PuntProjectie = True
                     End If
 
                 End If
                 ' One file failing to import shows a message and the loop goes on to the next
                 ' file. An exception instead ends the loop for all remaining files.
                 For i = 0 To MaxBestand
-                    result = ImportGEF.ImportGEFBestand(GEFFiles(i), point)
+                    result = ImportGEF.ImportGEFBestand(GEFFiles(i), LocationOnly)
                     If result = True Then
                         ' A coordinate still 0 is missing from the file: the user gives it in
                         ' FRM_Coordinaat, which writes it back to XCoord, YCoord and ZCoord.
@@ -294,21 +294,21 @@ Public Class FRM_GEFAnalyser
                             ' Aantalkolommen is read right after this file's import. Files with
                             ' two columns or fewer get no points and no graphs.
                             If Aantalkolommen > 2 Then
-                                ' test3 comes from FillAnalyseTabel, which runs once before the
-                                ' loop. If it is False, the whole import stops at the first file
-                                ' with more than two columns. Exit Sub inside Try still runs
-                                ' Finally, so the cursor is reset.
-                                If test3 Then
+                                ' AnalyseTabelGevuld comes from FillAnalyseTabel, which runs once
+                                ' before the loop. If it is False, the whole import stops at the
+                                ' first file with more than two columns. Exit Sub inside Try still
+                                ' runs Finally, so the cursor is reset.
+                                If AnalyseTabelGevuld Then
                                     DatabaseExist = MateriaalToekenning.FillSWTable()
                                 Else
                                     MsgBox("De toepassing kan niet verder gaan omdat de vergelijkingstabel niet goed werd geladen")
                                     Exit Sub
                                 End If
                                 If DatabaseExist Then
-                                    If point Then
+                                    If LocationOnly Then
                                         C3D_Functions.CreateC3DLocation(GEFFiles(i))
                                     Else
-                                        C3D_Functions.CreateC3DPoints(GEFPReader)
+                                        C3D_Functions.CreateC3DPoints(PuntProjectie)
                                     End If
                                 Else
                                     MsgBox("De geselecteerde GEF bestanden bevatten te weinig informatie voor het bepalen van de grondsoort. De applicatie wordt afgesloten")
@@ -318,8 +318,8 @@ Public Class FRM_GEFAnalyser
 
                             End If
                             ' This check sits inside the Civil 3D points check, so graphs are
-                            ' drawn only when points are also requested. 1134 hides the option
-                            ' otherwise.
+                            ' drawn only when points are also requested.
+                            ' CHK_Civil3DPoints_CheckedChanged hides the option otherwise.
                             If Chk_TekenInLengteProfiel.Checked Then
                                 If CHK_GRID.Checked = True Then
                                     ' DrawGrid is set again for each file, just before
@@ -393,7 +393,7 @@ Public Class FRM_GEFAnalyser
 
     Private Sub TXT_Pundruk_HSchaal_TextChanged(sender As Object, e As EventArgs) Handles TXT_Pundruk_HSchaal.TextChanged
         If IsNumeric(TXT_Pundruk_HSchaal.Text) Then
-            QcSCale = CDbl(TXT_Pundruk_HSchaal.Text)
+            QcScale = CDbl(TXT_Pundruk_HSchaal.Text)
         End If
     End Sub
 
@@ -452,11 +452,9 @@ Public Class FRM_GEFAnalyser
     End Sub
 
     Private Sub BTN_EditConfigfile_Click(sender As Object, e As EventArgs) Handles BTN_EditConfigfile.Click
-        Dim TxtPath As String
-        TxtPath = ConfigFile
         ' Notepad runs as a separate process, and this call returns without waiting for it to
         ' close. The path is quoted so that spaces and backslashes in it reach Notepad intact.
-        Process.Start("notepad.exe", """" & TxtPath & """")
+        Process.Start("notepad.exe", """" & ConfigFile & """")
 
 
     End Sub
